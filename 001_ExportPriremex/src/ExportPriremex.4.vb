@@ -2,16 +2,6 @@ Partial Public Class ExportPRIREMEX
 
     'Dataset de recuperation des données
 
-    Private Shared Function LireOctets(br As System.IO.BinaryReader, count As Integer) As Byte()
-        ' Position can be past Length, so remaining can be negative; Math.Max clamps it to zero
-        ' and the read then returns no bytes.
-        Dim remaining As Long = br.BaseStream.Length - br.BaseStream.Position
-        ' A length word larger than what is left only reads to end of file. This avoids allocating
-        ' a buffer sized from a corrupt length.
-        If count > remaining Then count = CInt(Math.Max(remaining, 0))
-        Return br.ReadBytes(count)
-    End Function
-
     ''' <summary>
     ''' Reads one 0000001B record from the current position. It adds one row per value word to
     ''' T0000001B, or a single row when there are none, then reads past the record's trailing
