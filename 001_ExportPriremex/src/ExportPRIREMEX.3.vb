@@ -79,7 +79,7 @@ Partial Public Class ExportPRIREMEX
 
     End Sub
 
-    Private Shared Sub AddTaggedValueRow(br As BinaryReader, numero_section As String, type_section As String)
+    Private Shared Sub AddTaggedValueRow(br As BinaryReader, numero_section As String, type_section As String, Optional table As String = "T00000038")
         Dim Lg_champ As Integer = 0, Nom_champ As String = ""
         Dim val As String
         Dim Ref_Sous_Section As String = ""
@@ -106,13 +106,13 @@ Partial Public Class ExportPRIREMEX
 
         End If
 
-        Dim row = dsPriremex.Tables("T00000038").NewRow
+        Dim row = dsPriremex.Tables(table).NewRow
         row("Numero_section") = numero_section
         row("Type_section") = type_section
         row("Nom_champ") = Nom_champ
         row("VALEUR_CHAMP") = val
         row("Ref_Sous_Section") = Ref_Sous_Section
-        dsPriremex.Tables("T00000038").Rows.Add(row)
+        dsPriremex.Tables(table).Rows.Add(row)
     End Sub
 
     ''' <summary>
@@ -485,6 +485,146 @@ suite:
         row2("Ref_Sous_Section") = val2
         dsPriremex.Tables("T0000001F").Rows.Add(row2)
 
+    End Sub
+
+    ''' <summary>
+    ''' Field list, the layout traitement_I00000003 reads: a 4-byte count, then per field a
+    ''' length-prefixed XOR name and a tag (1: 4 bytes; 2: 8 bytes; 3: sub-tag 0 and a 4-byte
+    ''' reference, or sub-tag 1 and a length-prefixed XOR text). One row per field goes to
+    ''' T0000000E, where the account and 0000002E records find it by section number.
+    ''' </summary>
+    Private Shared Sub traitement_0000000E(br As BinaryReader, numero_section As String, type_section As String)
+        traitement_I00000003(br, numero_section, type_section, "T0000000E")
+    End Sub
+
+    ''' <summary>
+    ''' Analytic section or structure: FFFF8000, a layout tag, a count, then that many entries of a
+    ''' 4-byte key and a value. With tag 3 the value is the 00000000 or FFFF8000 marker alone or a
+    ''' length-prefixed XOR text; with tags 1, 6 and 4 it is one 4-byte word, kept as FFFF8000 or
+    ''' as a decimal number. An unknown tag reads nothing more. One row per entry: key, value.
+    ''' </summary>
+    Private Shared Sub traitement_0000000D(br As BinaryReader, numero_section As String, type_section As String)
+        Dim Lg_champ As Integer = 0, Nom_champ, val, layout As String, nbVal As Integer
+        Dim tmp = BitConverter.ToString(br.ReadBytes(4))
+        tmp = Replace(tmp, "-", "")
+
+        tmp = BitConverter.ToString(br.ReadBytes(4))
+        layout = Replace(tmp, "-", "")
+        If layout <> "00000003" And layout <> "00000001" And layout <> "00000006" And layout <> "00000004" Then
+            Exit Sub
+        End If
+
+        tmp = BitConverter.ToString(br.ReadBytes(4))
+        tmp = Replace(tmp, "-", "")
+        nbVal = CLng("&H" & tmp)
+        ' Every entry takes at least a key and a value word.
+        If nbVal > 0 Then EnsureAvailable(br, CLng(nbVal) * 8)
+        While nbVal > 0
+            tmp = BitConverter.ToString(br.ReadBytes(4))
+            Nom_champ = Replace(tmp, "-", "")
+
+            tmp = BitConverter.ToString(br.ReadBytes(4))
+            val = Replace(tmp, "-", "")
+            If layout = "00000003" Then
+                If val <> "00000000" And val <> "FFFF8000" Then
+                    Lg_champ = CLng("&H" & val)
+                    tmp = BitConverter.ToString(ReadBlock(br, Lg_champ))
+                    tmp = Replace(tmp, "-", "")
+                    val = hex2xor(tmp)
+                End If
+            ElseIf val <> "FFFF8000" Then
+                val = CLng("&H" & val).ToString
+            End If
+
+            Dim row = dsPriremex.Tables("T0000000D").NewRow
+            row("Numero_section") = numero_section
+            row("Type_section") = type_section
+            row("Nom_champ") = Nom_champ
+            row("VALEUR_CHAMP") = val
+            row("Ref_Sous_Section") = ""
+            dsPriremex.Tables("T0000000D").Rows.Add(row)
+            nbVal = nbVal - 1
+        End While
+    End Sub
+
+    ''' <summary>
+    ''' Account settings: FFFF8000, then the account length as one 4-byte word. One row, whose value
+    ''' is that length in decimal, e.g. 0000000A gives "10".
+    ''' </summary>
+    Private Shared Sub traitement_00000017(br As BinaryReader, numero_section As String, type_section As String)
+        Dim tmp = BitConverter.ToString(br.ReadBytes(4))
+        tmp = Replace(tmp, "-", "")
+
+        tmp = BitConverter.ToString(br.ReadBytes(4))
+        tmp = Replace(tmp, "-", "")
+
+        Dim row = dsPriremex.Tables("T00000017").NewRow
+        row("Numero_section") = numero_section
+        row("Type_section") = type_section
+        row("Nom_champ") = ""
+        row("VALEUR_CHAMP") = CLng("&H" & tmp).ToString
+        row("Ref_Sous_Section") = ""
+        dsPriremex.Tables("T00000017").Rows.Add(row)
+    End Sub
+
+    ''' <summary>
+    ''' Auxiliary-account settings: FFFF8000, then the section number of the 0000000E field list
+    ''' that holds tailleCodeAux. One row, with that section number as Nom_champ.
+    ''' </summary>
+    Private Shared Sub traitement_0000002E(br As BinaryReader, numero_section As String, type_section As String)
+        Dim tmp = BitConverter.ToString(br.ReadBytes(4))
+        tmp = Replace(tmp, "-", "")
+
+        tmp = BitConverter.ToString(br.ReadBytes(4))
+        tmp = Replace(tmp, "-", "")
+
+        Dim row = dsPriremex.Tables("T0000002E").NewRow
+        row("Numero_section") = numero_section
+        row("Type_section") = type_section
+        row("Nom_champ") = tmp
+        row("VALEUR_CHAMP") = ""
+        row("Ref_Sous_Section") = ""
+        dsPriremex.Tables("T0000002E").Rows.Add(row)
+    End Sub
+
+    ''' <summary>
+    ''' Value list, the layout traitement_0000001E reads: four skipped 4-byte words, a count, that
+    ''' many 4-byte entries, a length-prefixed XOR label and two trailing words. One row per entry
+    ''' and one for the label, in T00000016.
+    ''' </summary>
+    Private Shared Sub traitement_00000016(br As BinaryReader, numero_section As String, type_section As String)
+        traitement_0000001E(br, numero_section, type_section, "T00000016")
+    End Sub
+
+    ''' <summary>
+    ''' Value list, read as for 00000016; rows go to T00000018.
+    ''' </summary>
+    Private Shared Sub traitement_00000018(br As BinaryReader, numero_section As String, type_section As String)
+        traitement_0000001E(br, numero_section, type_section, "T00000018")
+    End Sub
+
+    ''' <summary>
+    ''' Tagged value, the layout AddTaggedValueRow reads: a skipped word, the tag 00000002, an
+    ''' 8-byte name and an 8-byte value, all kept as hex. One row in T00000023.
+    ''' </summary>
+    Private Shared Sub traitement_00000023(br As BinaryReader, numero_section As String, type_section As String)
+        AddTaggedValueRow(br, numero_section, type_section, "T00000023")
+    End Sub
+
+    ''' <summary>
+    ''' Tagged value, read as for 00000023; the row goes to T00000039.
+    ''' </summary>
+    Private Shared Sub traitement_00000039(br As BinaryReader, numero_section As String, type_section As String)
+        AddTaggedValueRow(br, numero_section, type_section, "T00000039")
+    End Sub
+
+    ''' <summary>
+    ''' Dated list, the layout traitement_I00000002 reads: a layout word, a count, then per entry a
+    ''' date word and a value (with layout 3 a length-prefixed XOR text). One row per entry in
+    ''' T00000028.
+    ''' </summary>
+    Private Shared Sub traitement_00000028(br As BinaryReader, numero_section As String, type_section As String)
+        traitement_I00000002(br, numero_section, type_section, "T00000028")
     End Sub
 
 End Class

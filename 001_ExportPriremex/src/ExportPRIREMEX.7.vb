@@ -558,4 +558,38 @@ recommencez:
         Return br.ReadBytes(taille)
     End Function
 
+    ''' <summary>
+    ''' Dated list, the layout traitement_I00000002 reads: a layout word, a count, then per entry a
+    ''' date word and a value (with layout 3 a length-prefixed XOR text). One row per entry in
+    ''' A0000002A.
+    ''' </summary>
+    Private Shared Sub traitement_A0000002A(ByVal br As BinaryReader, ByVal numero_section As String, ByVal type_section As String)
+        traitement_I00000002(br, numero_section, type_section, "A0000002A")
+    End Sub
+
+    ''' <summary>
+    ''' Tagged value, the layout AddTaggedValueRow reads: a skipped word, the tag 00000002, an
+    ''' 8-byte name and an 8-byte value, all kept as hex. One row in A00000002.
+    ''' </summary>
+    Private Shared Sub traitement_A00000002(ByVal br As BinaryReader, ByVal numero_section As String, ByVal type_section As String)
+        AddTaggedValueRow(br, numero_section, type_section, "A00000002")
+    End Sub
+
+    ''' <summary>
+    ''' Value list, the layout traitement_0000001E reads: four skipped 4-byte words, a count, that
+    ''' many 4-byte entries, a length-prefixed XOR label and two trailing words. One row per entry
+    ''' and one for the label, in A00000001.
+    ''' </summary>
+    Private Shared Sub traitement_A00000001(ByVal br As BinaryReader, ByVal numero_section As String, ByVal type_section As String)
+        traitement_0000001E(br, numero_section, type_section, "A00000001")
+    End Sub
+
+    ''' <summary>
+    ''' Fixed block of six 4-byte words, the third one FFFF8000, read by SkipFixedSection. Nothing is
+    ''' kept: there is no table for this section.
+    ''' </summary>
+    Private Shared Sub traitement_A00000028(ByVal br As BinaryReader, ByVal numero_section As String, ByVal type_section As String)
+        SkipFixedSection(br, numero_section, type_section)
+    End Sub
+
 End Class

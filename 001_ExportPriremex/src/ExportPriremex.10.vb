@@ -109,7 +109,7 @@ Partial Public Class ExportPRIREMEX
     ''' row whose Ref_Sous_Section begins with the layout number. An unrecognised layout reads
     ''' nothing more and adds no rows.
     ''' </summary>
-    Public Shared Sub traitement_I00000002(ByVal br As BinaryReader, ByVal numero_section As String, ByVal type_section As String)
+    Public Shared Sub traitement_I00000002(ByVal br As BinaryReader, ByVal numero_section As String, ByVal type_section As String, Optional ByVal table As String = "I00000002")
         Dim Ref_ssSection As String
         Dim i As Integer = 0
         Dim num As Integer = 0
@@ -142,13 +142,13 @@ Partial Public Class ExportPRIREMEX
                         str5 = Replace(str5, "-", "")
                         str6 = hex2xor(str5)
                     End If
-                    Dim row As DataRow = dsPriremex.Tables("I00000002").NewRow()
+                    Dim row As DataRow = dsPriremex.Tables(table).NewRow()
                     row("Numero_section") = numero_section
                     row("Type_section") = type_section
                     row("Nom_champ") = num1
                     row("VALEUR_CHAMP") = str6
                     row("Ref_Sous_Section") = "3 " & Ref_ssSection
-                    dsPriremex.Tables("I00000002").Rows.Add(row)
+                    dsPriremex.Tables(table).Rows.Add(row)
                     num2 = (num2 - 1)
                 End While
             Case "00000004"
@@ -171,13 +171,13 @@ Partial Public Class ExportPRIREMEX
                         str6 = str5
                     End If
 
-                    Dim row As DataRow = dsPriremex.Tables("I00000002").NewRow()
+                    Dim row As DataRow = dsPriremex.Tables(table).NewRow()
                     row("Numero_section") = numero_section
                     row("Type_section") = type_section
                     row("Nom_champ") = dateName
                     row("VALEUR_CHAMP") = str6
                     row("Ref_Sous_Section") = "4 " & Ref_ssSection
-                    dsPriremex.Tables("I00000002").Rows.Add(row)
+                    dsPriremex.Tables(table).Rows.Add(row)
 
                     num2 = (num2 - 1)
                 End While
@@ -197,13 +197,13 @@ Partial Public Class ExportPRIREMEX
                     str5 = Replace(str5, "-", "")
                     str6 = PriremexMontant2(str5, "I00000002")
 
-                    Dim row As DataRow = dsPriremex.Tables("I00000002").NewRow()
+                    Dim row As DataRow = dsPriremex.Tables(table).NewRow()
                     row("Numero_section") = numero_section
                     row("Type_section") = type_section
                     row("Nom_champ") = dateName
                     row("VALEUR_CHAMP") = str6
                     row("Ref_Sous_Section") = "5 " & Ref_ssSection
-                    dsPriremex.Tables("I00000002").Rows.Add(row)
+                    dsPriremex.Tables(table).Rows.Add(row)
 
                     num2 = (num2 - 1)
                 End While
@@ -222,13 +222,13 @@ Partial Public Class ExportPRIREMEX
                     str5 = Replace(str5, "-", "")
                     str6 = PriremexMontant2(str5, "I00000002")
 
-                    Dim row As DataRow = dsPriremex.Tables("I00000002").NewRow()
+                    Dim row As DataRow = dsPriremex.Tables(table).NewRow()
                     row("Numero_section") = numero_section
                     row("Type_section") = type_section
                     row("Nom_champ") = dateName
                     row("VALEUR_CHAMP") = str6
                     row("Ref_Sous_Section") = "2 " & Ref_ssSection
-                    dsPriremex.Tables("I00000002").Rows.Add(row)
+                    dsPriremex.Tables(table).Rows.Add(row)
 
                     num2 = (num2 - 1)
                 End While
@@ -248,13 +248,13 @@ Partial Public Class ExportPRIREMEX
                     ' Both words of this layout are dates.
                     str6 = date_priremex(CLng("&H" & str5))
 
-                    Dim row As DataRow = dsPriremex.Tables("I00000002").NewRow()
+                    Dim row As DataRow = dsPriremex.Tables(table).NewRow()
                     row("Numero_section") = numero_section
                     row("Type_section") = type_section
                     row("Nom_champ") = dateName
                     row("VALEUR_CHAMP") = str6
                     row("Ref_Sous_Section") = "6" & Ref_ssSection
-                    dsPriremex.Tables("I00000002").Rows.Add(row)
+                    dsPriremex.Tables(table).Rows.Add(row)
 
                     num2 = (num2 - 1)
                 End While
@@ -278,13 +278,13 @@ Partial Public Class ExportPRIREMEX
                         str6 = CStr(CLng("&H" & str5))
                     End If
 
-                    Dim row As DataRow = dsPriremex.Tables("I00000002").NewRow()
+                    Dim row As DataRow = dsPriremex.Tables(table).NewRow()
                     row("Numero_section") = numero_section
                     row("Type_section") = type_section
                     row("Nom_champ") = dateName
                     row("VALEUR_CHAMP") = str6
                     row("Ref_Sous_Section") = "1" & Ref_ssSection
-                    dsPriremex.Tables("I00000002").Rows.Add(row)
+                    dsPriremex.Tables(table).Rows.Add(row)
 
                     num2 = (num2 - 1)
                 End While

@@ -465,7 +465,7 @@ Partial Public Class ExportPRIREMEX
     ''' length-prefixed label and two trailing 4-byte words follow. Each entry adds one row, and the
     ''' label adds one more.
     ''' </summary>
-    Private Shared Sub traitement_0000001E(ByVal br As System.IO.BinaryReader, ByVal numero_section As String, ByVal type_section As String)
+    Private Shared Sub traitement_0000001E(ByVal br As System.IO.BinaryReader, ByVal numero_section As String, ByVal type_section As String, Optional ByVal table As String = "T0000001E")
         Dim compteur_data As Integer = 0
         Dim val_hexa As String
         val_hexa = BitConverter.ToString(br.ReadBytes(4))
@@ -490,14 +490,14 @@ Partial Public Class ExportPRIREMEX
             val_hexa = Replace(val_hexa, "-", "")
             libelle_destinataire = val_hexa
             Dim dr As DataRow
-            dr = dsPriremex.Tables("T0000001E").NewRow
+            dr = dsPriremex.Tables(table).NewRow
             dr.Item("Numero_section") = numero_section
             dr.Item("Type_section") = type_section
             dr.Item("Nom_champ") = nom_champ
             ' VALEUR_CHAMP holds the raw 8-digit hex of the entry.
             dr.Item("VALEUR_CHAMP") = libelle_destinataire
             dr.Item("Ref_Sous_Section") = ref_sous_section
-            dsPriremex.Tables("T0000001E").Rows.Add(dr)
+            dsPriremex.Tables(table).Rows.Add(dr)
             nb_ref_reglement_titulaire = nb_ref_reglement_titulaire - 1
         End While
         val_hexa = BitConverter.ToString(br.ReadBytes(4))
@@ -514,13 +514,13 @@ Partial Public Class ExportPRIREMEX
 
 
         Dim dr_1 As DataRow
-        dr_1 = dsPriremex.Tables("T0000001E").NewRow
+        dr_1 = dsPriremex.Tables(table).NewRow
         dr_1.Item("Numero_section") = numero_section
         dr_1.Item("Type_section") = type_section
         dr_1.Item("Nom_champ") = nom_champ
         dr_1.Item("VALEUR_CHAMP") = libelle_destinataire
         dr_1.Item("Ref_Sous_Section") = ref_sous_section
-        dsPriremex.Tables("T0000001E").Rows.Add(dr_1)
+        dsPriremex.Tables(table).Rows.Add(dr_1)
         ' The two trailing words are read only to advance the stream.
         val_hexa = BitConverter.ToString(br.ReadBytes(4))
         val_hexa = Replace(val_hexa, "-", "")

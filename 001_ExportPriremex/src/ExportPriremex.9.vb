@@ -429,7 +429,7 @@ Partial Public Class ExportPRIREMEX
 
     End Sub
 
-    Public Shared Sub traitement_I00000003(ByVal br As BinaryReader, ByVal numero_section As String, ByVal type_section As String)
+    Public Shared Sub traitement_I00000003(ByVal br As BinaryReader, ByVal numero_section As String, ByVal type_section As String, Optional ByVal table As String = "I00000003")
         Dim hexValue As String
         Dim valeur_champ As String
         Dim code_libelle As String
@@ -509,13 +509,13 @@ Partial Public Class ExportPRIREMEX
             End Select
             nb_sous_sous_sections = nb_sous_sous_sections - 1
             ch = Replace(ch, "'", "''")
-            dr_i00003 = dsPriremex.Tables("I00000003").NewRow
+            dr_i00003 = dsPriremex.Tables(table).NewRow
             dr_i00003("Numero_section") = numero_section
             dr_i00003("Type_section") = type_section
             dr_i00003("Nom_champ") = nom_champ
             dr_i00003("VALEUR_CHAMP") = ch
             dr_i00003("Ref_Sous_Section") = ref_sous_section
-            dsPriremex.Tables("I00000003").Rows.Add(dr_i00003)
+            dsPriremex.Tables(table).Rows.Add(dr_i00003)
 
         End While
     End Sub
