@@ -77,10 +77,11 @@ Partial Public Class ExportPRIREMEX
         dsPriremex.Tables.Add(tableEx)
 
         '**************************************************************************1
-        nom_fichier = Replace(fichier, "\gestion\associes", "")
-        ' For example, "...\Dossier\gestion\associes" becomes "...\Dossier", and its last segment
-        ' "Dossier" is stored in NumeroDossier for every partner.
-        Dim resultSplit As Array = Split(nom_fichier, "\")
+        nom_fichier = Replace(fichier, Path.DirectorySeparatorChar & "gestion" & Path.DirectorySeparatorChar & "associes", "")
+        ' With the machine's separator, "...\Dossier\gestion\associes" becomes "...\Dossier" (and
+        ' ".../Dossier/gestion/associes" ".../Dossier"), and its last segment "Dossier" is stored in
+        ' NumeroDossier for every partner.
+        Dim resultSplit As Array = Split(nom_fichier, Path.DirectorySeparatorChar)
         Dim tailleSplitFichier As Integer = resultSplit.Length
         nom_fichier = CStr(resultSplit(tailleSplitFichier - 1))
         Rem Récupérer le fichier contenant la base de données

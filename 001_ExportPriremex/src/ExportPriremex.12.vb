@@ -314,10 +314,10 @@ Partial Public Class ExportPRIREMEX
                     dp.CodeQuadra = "ERREUR"
                     dp.RaisonSociale = "DP illisible en Erreur"
                 End Try
-                morceaux = Split(Path.GetFullPath(fichier).ToString(), "\")
-                ' The folder two levels above the dp file names the client record. For
-                ' C:\base\ABC123\sub\dp the split gives five parts, and index 5 - 3 = 2 picks
-                ' ABC123. A dp file fewer than two folders below the drive root gives a negative
+                morceaux = Split(Path.GetFullPath(fichier).ToString(), Path.DirectorySeparatorChar)
+                ' The folder two levels above the dp file names the client record; the path is
+                ' split on the machine's separator. For C:\base\ABC123\sub\dp the split gives five
+                ' parts, and index 5 - 3 = 2 picks ABC123. A dp file fewer than two folders below the drive root gives a negative
                 ' index and throws. After a parse error CodeDossier is Nothing, which compares
                 ' equal to "" here, so it still gets the folder name.
                 If dp.CodeDossier = "" Then dp.CodeDossier = morceaux(morceaux.length - 3)
