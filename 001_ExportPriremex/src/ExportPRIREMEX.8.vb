@@ -6,7 +6,7 @@ Partial Public Class ExportPRIREMEX
 
     ''' <summary>
     ''' Returns one list in this order: the account settings, the journals, the chart of accounts,
-    ''' then the journal entries. Returns Nothing on a wrong signature, a bad length prefix or an
+    ''' the collective labels (Etiquette), then the journal entries. Returns Nothing on a wrong signature, a bad length prefix or an
     ''' unknown block type.
     ''' </summary>
     Public Shared Function Analyse_COMPTA(ByVal fichier As String) As ArrayList
@@ -489,6 +489,8 @@ Partial Public Class ExportPRIREMEX
 
             arrayList_pcg.Add(P)
         Next
+        ' The collective labels, resolved above, follow the chart of accounts.
+        arrayList_pcg.AddRange(T_collectif)
 
         T = dsPriremex.Tables!T0000001D
         DR = T.Select()
