@@ -283,6 +283,8 @@ Partial Public Class ExportPRIREMEX
             Next
             resultat.LPriremex = listeImmos
         End If
+        ' Count bounds the GetNext accessors.
+        If resultat.LPriremex IsNot Nothing Then resultat.Count = resultat.LPriremex.Count
         Return resultat
     End Function
 
@@ -329,6 +331,7 @@ Partial Public Class ExportPRIREMEX
             End If
         Next
         resultat.LPriremex = liste
+        resultat.Count = liste.Count
         Return resultat
     End Function
 
@@ -374,8 +377,9 @@ Partial Public Class ExportPRIREMEX
         End Function
 
         Public Function GetNextDP() As iChamps_DP Implements iExportArray.GetNextDP
-            ' The bound is the field Count, not LPriremex.Count. Count stays 0 unless the caller sets
-            ' it. In that case every GetNext call returns Nothing while Index still advances.
+            ' The bound is the field Count, which ExportFileOrListePriremex and TraitementDP set to
+            ' the size of LPriremex. Past it every GetNext call returns Nothing while Index still
+            ' advances.
             Index = Index + 1
             GetNextDP = Nothing
             If Index < Count Then
