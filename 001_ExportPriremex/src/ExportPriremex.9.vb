@@ -377,6 +377,8 @@ Partial Public Class ExportPRIREMEX
             hexValue = Replace(hexValue, "-", "")
             ch = ch & ";" & hexValue
         Next j
+        ' Drops the separator before the first id, so the list reads id1;id2.
+        ch = Mid(ch, 2)
         If PPP = 1 Then
             ch = Replace(ch, ";", "")
         End If
