@@ -1,3 +1,6 @@
+' The library keeps its staging tables in shared fields, so tests run one at a time.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>
 ''' Test helper: builds a file in the layout the library reads (signature 23 33 20, big-endian
 ''' 4-byte words, length-prefixed texts whose bytes are XOR FF, amounts as big-endian doubles).
