@@ -6,8 +6,8 @@ Partial Public Class ExportPRIREMEX
 
     ''' <summary>
     ''' Returns one list in this order: the account settings, the journals, the chart of accounts,
-    ''' the collective labels (Etiquette), then the journal entries. Returns Nothing on a wrong signature, a bad length prefix or an
-    ''' unknown block type.
+    ''' the collective labels (Etiquette), then the journal entries. Returns Nothing on a wrong
+    ''' signature, a bad length prefix or an unknown block type.
     ''' </summary>
     Public Shared Function Analyse_COMPTA(ByVal fichier As String) As ArrayList
 

@@ -463,7 +463,7 @@ Partial Public Class ExportPRIREMEX
     ''' <summary>
     ''' Layout: four skipped 4-byte words, then a count, then that many 4-byte entries. A
     ''' length-prefixed label and two trailing 4-byte words follow. Each entry adds one row, and the
-    ''' label adds one more.
+    ''' label adds one more, in T0000001E or the table named by the caller.
     ''' </summary>
     Private Shared Sub traitement_0000001E(ByVal br As System.IO.BinaryReader, ByVal numero_section As String, ByVal type_section As String, Optional ByVal table As String = "T0000001E")
         Dim compteur_data As Integer = 0
