@@ -25,7 +25,8 @@ async function main() {
 
   console.log(`AnalyseCompta ${comptaFile}`);
   const liste = await call('AnalyseCompta', compta);
-  for (const item of Array.isArray(liste) ? liste : [liste]) console.log('  ' + show(item));
+  if (liste === null) console.log('  nothing came back: not an accounting export file');
+  else for (const item of Array.isArray(liste) ? liste : [liste]) console.log('  ' + show(item));
 
   for (const listeToExport of ['journal', 'compte', 'ecriture']) {
     const result = await call('ExportFileOrListePriremex', { ipl: compta, path: output, filePriremex: `_${listeToExport}.txt`, listeToExport });
@@ -36,7 +37,8 @@ async function main() {
 
   console.log(`TraitementDP ${clientFolder}`);
   const dossiers = await call('TraitementDP', path.resolve(clientFolder));
-  for (const dp of dossiers.LPriremex) console.log(`  ${dp.CodeDossier} | ${dp.RaisonSociale} | ${dp.Ville}`);
+  if (typeof dossiers === 'string') console.log('  ' + dossiers);
+  else for (const dp of dossiers.LPriremex) console.log(`  ${dp.CodeDossier} | ${dp.RaisonSociale} | ${dp.Ville}`);
   console.log('TraitementDP without a path: ' + await call('TraitementDP', null));
 }
 
