@@ -320,8 +320,8 @@ Partial Public Class ExportPRIREMEX
                 ' The folder two levels above the dp file names the client record; the path is
                 ' split on the machine's separator. For C:\base\ABC123\sub\dp the split gives five
                 ' parts, and index 5 - 3 = 2 picks ABC123. A dp file fewer than two folders below the
-                ' drive root gives a negative index and throws. After a parse error CodeDossier is Nothing, which compares
-                ' equal to "" here, so it still gets the folder name.
+                ' drive root gives a negative index and throws. After a parse error CodeDossier is
+                ' Nothing, which compares equal to "" here, so it still gets the folder name.
                 If dp.CodeDossier = "" Then dp.CodeDossier = morceaux(morceaux.length - 3)
                 ' When the parsed code differs from the folder name, both are kept as folder:code.
                 ' For example, folder ABC123 and parsed XYZ give ABC123:XYZ, so the folder name
