@@ -116,11 +116,11 @@ Partial Public Class ExportPRIREMEX
                 If codeentetezonesupplementaires <> "00000000" Then
                     ' Zone definitions are found by searching for the header code followed by
                     ' "0000000E". The search runs to the end of the string, not only to the next
-                    ' journal key.
-                    index = str.IndexOf(codeentetezonesupplementaires & "0000000E", index)
-                    If index <> -1 Then
+                    ' journal key. When none is found, index stays put for the next key search.
+                    Dim position_zones As Integer = str.IndexOf(codeentetezonesupplementaires & "0000000E", index)
+                    If position_zones <> -1 Then
                         'Trouvée du début d'un compte
-                        index += 1
+                        index = position_zones + 1
                         index += 16
                         numeroperformat = CLng("&H" & Mid(str, index, 8))
                         index += 8
@@ -178,7 +178,7 @@ Partial Public Class ExportPRIREMEX
                                                             'Lecture code section analytique
                                                             posfincompte += 8
                                                             numeroperformat = CLng("&H" & Mid(str, posfincompte, 8))
-                                                            index += 8
+                                                            posfincompte += 8
                                                             For n = 1 To numeroperformat
                                                                 prefixeetnumerocompte = Mid(str, posfincompte, 8)
                                                                 posfincompte += 8
