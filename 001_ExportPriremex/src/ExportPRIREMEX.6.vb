@@ -106,6 +106,8 @@ Partial Public Class ExportPRIREMEX
         ' There is one pass per field, and every branch below must leave Place on the next
         ' field's length word.
         While aga > 0
+            ' A field whose value is not read below has none, not the previous field's value.
+            mdur = Nothing
             Tailles = CInt(CLng("&H" & CStr((Mid(str, Place, 8)))) * 2)
             Place = Place + 8
             Nom_champ = Hex2Xor(Mid(str, Place, Tailles))
@@ -585,7 +587,6 @@ Partial Public Class ExportPRIREMEX
                     champs_sgafvalue.EmpCotRetCompNonC = mdur
                 Case "EmpMedTrav"
                     mdur = Replace(mdur, "'", "''")
-                    mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
                     champs_sgafvalue.EmpMedTrav = mdur
                 Case "EmpPrevCadres"
@@ -934,6 +935,7 @@ Partial Public Class ExportPRIREMEX
         Else
             NomPrenomDG = Left(controle_valeurCodeQUADRA(champs_sgafvalue.CodeDossier), 6)
         End If
+        champs_sgafvalue.CodeQuadra = NomPrenomDG
 ' Both the error exits and the normal path return from here. After an error, CodeQuadra holds
 ' "ERREUR".
 fin:

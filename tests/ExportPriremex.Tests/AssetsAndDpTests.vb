@@ -82,4 +82,18 @@ Public Class AssetsAndDpTests
         lus.Sort()
         Assert.Equal({"CLIENT1|Boulangerie Martin", "CLIENT2:CLI002|Garage Durand", "CLIENT3|DP illisible en Erreur"}, lus)
     End Sub
+
+    <Fact>
+    Public Sub A_dp_record_gets_its_quadra_code_and_each_field_only_its_own_value()
+        Dim f = New PriremexFile().Raw(&H23, &H33, &H20).XorText("DP").Words(&HC1, 1, 2, 4).XorText("Methode").XorText("Valeur").Words(3, 8, 4) _
+            .TextField("CodeDossier", "42").TextField("Ville", "O'Brien").TextField("EmpMedTrav", "O'Brien").RefField("Telephone", 0)
+        f.Save(Path.Combine(dossier, "CLIENT4", "dossier", "dp"))
+
+        Dim dp As ExportPRIREMEX.Champs_DP = ExportPRIREMEX.TraitementDP(dossier).LPriremex(0)
+
+        Assert.Equal("CLIENT4:42", dp.CodeDossier)
+        Assert.Equal("000042", dp.CodeQuadra)
+        Assert.Equal(dp.Ville, dp.EmpMedTrav)
+        Assert.Null(dp.Telephone)
+    End Sub
 End Class
