@@ -76,8 +76,9 @@ Partial Public Class ExportPRIREMEX
         ' Libellé_transaction_M           M  00000004 (peut etre 00000000 ou FFFF8000)
         val_hexa = BitConverter.ToString(br.ReadBytes(4))
         val_hexa = Replace(val_hexa, "-", "")
-        ' Unlike the amount, this length is used without a sentinel check.
-        compteur_data = CInt(CLng("&H" & val_hexa))
+        ' The FFFF8000 marker stands for an empty label, as it does for the amount.
+        compteur_data = 0
+        If val_hexa <> "FFFF8000" Then compteur_data = CInt(CLng("&H" & val_hexa))
 
         ' Libellé_transaction_M           M  XXXXXXXX
         val_hexa = BitConverter.ToString(lire_octets(br, compteur_data))
@@ -306,7 +307,8 @@ Partial Public Class ExportPRIREMEX
         ' Libellé_transaction_M           M  00000004 (peut etre 00000000 ou FFFF8000)
         val_hexa = BitConverter.ToString(br.ReadBytes(4))
         val_hexa = Replace(val_hexa, "-", "")
-        compteur_data = CInt(CLng("&H" & val_hexa))
+        compteur_data = 0
+        If val_hexa <> "FFFF8000" Then compteur_data = CInt(CLng("&H" & val_hexa))
 
         ' Libellé_transaction_M           M  XXXXXXXX
         val_hexa = BitConverter.ToString(lire_octets(br, compteur_data))

@@ -47,6 +47,17 @@ Public Class ComptaTests
     End Sub
 
     <Fact>
+    Public Sub Analyse_COMPTA_reads_entries_whose_label_length_is_the_absent_marker()
+        Dim f = SampleFiles.Compta()
+        f.Section(&H60, &H20).Words(PriremexFile.Day(2024, 1, 1), &H20).Text("F9").Word(PriremexFile.Absent).Amount(5).Words(0, 0, 0, PriremexFile.Absent) _
+            .Raw(&H6E).Words(0, 0).Raw(&H45).Words(0, 0)
+        f.Section(&H61, &H34).Words(PriremexFile.Day(2024, 1, 1), &H20).Text("X2").Word(PriremexFile.Absent).Amount(10).Words(0, 0, 0, PriremexFile.Absent) _
+            .Raw(&H6E).Words(0, 0).Raw(&H45).Words(0, 0).Raw(New Byte(7) {}).Word(0)
+
+        Assert.Equal(10, ExportPRIREMEX.Analyse_COMPTA(Ecrire(f)).Count)
+    End Sub
+
+    <Fact>
     Public Sub Export_Associe_returns_each_partner_with_its_fields_and_the_dossier_folder()
         Dim chemin = Path.Combine(dossier, "Dossier1", "gestion", "associes")
         SampleFiles.Associes().Save(chemin)
