@@ -322,6 +322,7 @@ Partial Public Class ExportPRIREMEX
                                 Dim TL3 As DataTable
                                 TL3 = dsPriremex.Tables("I00000002")
                                 Champs3 = TL3.Select("Numero_section = '" & Champs2(j).Item(4) & "'")
+                                Valeur_finale_sect = ""
                                 For k = 0 To Champs3.GetUpperBound(0)
                                     Valeur_finale_sect = Champs3(k).Item(3)
                                 Next
@@ -407,6 +408,7 @@ Partial Public Class ExportPRIREMEX
                                 Dim TL3 As DataTable
                                 TL3 = dsPriremex.Tables("I00000002")
                                 Champs3 = TL3.Select("Numero_section = '" & Champs2(j).Item(4) & "'")
+                                Valeur_finale_sect = ""
                                 For k = 0 To Champs3.GetUpperBound(0)
                                     Valeur_finale_sect = Champs3(k).Item(3)
                                 Next
@@ -529,6 +531,7 @@ Partial Public Class ExportPRIREMEX
                                 Dim TL3 As DataTable
                                 TL3 = dsPriremex.Tables("I00000002")
                                 Champs3 = TL3.Select("Numero_section = '" & Champs2(j).Item(4) & "'")
+                                Valeur_finale_sect = ""
                                 For k = 0 To Champs3.GetUpperBound(0)
                                     Valeur_finale_sect = Champs3(k).Item(3).ToString
                                 Next

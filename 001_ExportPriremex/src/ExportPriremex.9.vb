@@ -282,10 +282,12 @@ Partial Public Class ExportPRIREMEX
             hexValue = System.BitConverter.ToString(br.ReadBytes(4))
             hexValue = Replace(hexValue, "-", "")
             'valeur champ
-            taille = CLng("&H" & hexValue)
-            hexValue = System.BitConverter.ToString(br.ReadBytes(taille))
-            hexValue = Replace(hexValue, "-", "")
-            valeur_champ = hex2xor(hexValue)
+            If hexValue <> "FFFF8000" Then ' FFFF8000 marks a null value
+                taille = CLng("&H" & hexValue)
+                hexValue = System.BitConverter.ToString(br.ReadBytes(taille))
+                hexValue = Replace(hexValue, "-", "")
+                valeur_champ = hex2xor(hexValue)
+            End If
 
             ' entete champ 00009764
             hexValue = System.BitConverter.ToString(br.ReadBytes(4))

@@ -38,6 +38,29 @@ Public Class AssetsAndDpTests
     End Sub
 
     <Fact>
+    Public Sub Analyse_IMMOS_leaves_empty_a_field_whose_reference_finds_no_value()
+        Dim f = PriremexFile.WithHeader()
+        f.Section(&H10, &H3).Word(2).AmountField("ValeurEntree", 2500).RefField("Compte", &H99)
+        f.Section(&H11, &H11).Words(PriremexFile.Absent, &H900, PriremexFile.Absent, &H10, 0, 0).XorText("IM001").Words(&H20, 1, &H30)
+        f.Section(&H20, &HD).Words(0, &H22, 0, 0, 0).XorText("218200").XorText("IMMO").Word(0)
+        f.Section(&H22, &H3).Word(2).TextField("libelle", "Vehicules").RefField("compteDotation", &H99)
+        f.Section(&H30, &HA).Words(PriremexFile.Absent, &H900, PriremexFile.Absent, &H33, 0, 0).XorText("IM001").Words(0, 0, 0, 0, 0) _
+            .XorText("ECO").Word(0).XorText("FISC").Word(0).XorText("IFRS").Word(0)
+        f.Section(&H33, &H3).Word(2).TextField("Nom", "Camion").RefField("Fournisseur", &H99)
+        ' A bank section whose value length is the absent marker.
+        f.Section(&H50, &H9).Words(PriremexFile.Absent, &H900, PriremexFile.Absent, &H900, 0, 0, PriremexFile.Absent, 0)
+        f.Save(dossier & "immos")
+
+        Dim liste = ExportPRIREMEX.Analyse_IMMOS(dossier & "immos")
+
+        Dim actif = liste.OfType(Of ExportPRIREMEX.Champs_IMMO)().Single()
+        Dim reference = liste.OfType(Of ExportPRIREMEX.champs_IMMO_REF_PC)().Single()
+        Dim attribut = liste.OfType(Of ExportPRIREMEX.champs_IMMO_ATTRIBUTS)().Single()
+        Assert.Equal({"2500|", "Vehicules|", "Camion|"},
+                     {actif.Valeur_Entree & "|" & actif.Compte, reference.libelle & "|" & reference.compteDotation, attribut.Nom & "|" & attribut.Fournisseur})
+    End Sub
+
+    <Fact>
     Public Sub Each_assets_kind_is_exported_to_the_entries_file_and_walked_to_its_end()
         Dim fichier = Immos()
 
