@@ -151,112 +151,116 @@ Partial Public Class ExportPRIREMEX
 
 
         FS = File.Open(fichier, FileMode.Open, FileAccess.Read)
-        FS.Seek(0, SeekOrigin.Begin)
-        BR = New BinaryReader(FS)
-        ' BitConverter gives "XX-XX-XX", so removing the dashes leaves an uppercase hex string to
-        ' compare. The same conversion is used for every block read below.
-        Block1 = System.BitConverter.ToString(BR.ReadBytes(3))
-        Block1 = Replace(Block1, "-", "")
-        If Block1 <> "233320" Then
-            Exit Function
-        End If
+        Try
+            FS.Seek(0, SeekOrigin.Begin)
+            BR = New BinaryReader(FS)
+            ' BitConverter gives "XX-XX-XX", so removing the dashes leaves an uppercase hex string to
+            ' compare. The same conversion is used for every block read below.
+            Block1 = System.BitConverter.ToString(BR.ReadBytes(3))
+            Block1 = Replace(Block1, "-", "")
+            If Block1 <> "233320" Then
+                Exit Function
+            End If
 
-        ' The length is 4 bytes in file order, read as big-endian hex. For example, bytes 00 00 01
-        ' 0A give "0000010A", which is 266.
-        Block1 = System.BitConverter.ToString(BR.ReadBytes(4))
-        Block1 = Replace(Block1, "-", "")
-        taille = CLng("&H" & Block1)
-        ' The length is clamped to the bytes left in the file. A declared 500 with 120 bytes
-        ' remaining reads 120.
-        taille = CInt(Math.Min(CLng(taille), FS.Length - FS.Position))
-        Block1 = System.BitConverter.ToString(BR.ReadBytes(taille))
-        Block1 = Replace(Block1, "-", "")
-        clé = hex2xor(Block1)
-
-        ' These 4 bytes are always consumed, whatever their value, so that the 12 skipped bytes
-        ' and the next length land on their fixed positions.
-        Block1 = System.BitConverter.ToString(BR.ReadBytes(4))
-        Block1 = Replace(Block1, "-", "")
-        If Block1 <> "000000C1" Then
-        End If
-
-        ' This is a fixed-width gap. The next length prefix starts right after it.
-        BR.ReadBytes(12)
-
-        ' This block and the next are length-prefixed in the same way as the first. After the
-        ' second one, the reader is at the first section header.
-        Block1 = System.BitConverter.ToString(BR.ReadBytes(4))
-        Block1 = Replace(Block1, "-", "")
-        taille = CLng("&H" & Block1)
-        taille = CInt(Math.Min(CLng(taille), FS.Length - FS.Position))
-
-        'lecture rubrique
-        Block1 = System.BitConverter.ToString(BR.ReadBytes(taille))
-        Block1 = Replace(Block1, "-", "")
-        clé = hex2xor(Block1)
-
-        Block1 = System.BitConverter.ToString(BR.ReadBytes(4))
-        Block1 = Replace(Block1, "-", "")
-        taille = CLng("&H" & Block1)
-        taille = CInt(Math.Min(CLng(taille), FS.Length - FS.Position))
-
-        'lecture nom coffre
-        Block1 = System.BitConverter.ToString(BR.ReadBytes(taille))
-        Block1 = Replace(Block1, "-", "")
-        clé = hex2xor(Block1)
-        'On lit chaque bloc et passe au bloc suivant
-        While FS.Position < FS.Length
+            ' The length is 4 bytes in file order, read as big-endian hex. For example, bytes 00 00 01
+            ' 0A give "0000010A", which is 266.
             Block1 = System.BitConverter.ToString(BR.ReadBytes(4))
             Block1 = Replace(Block1, "-", "")
-            id = Block1
-            ancienid = idcompte
+            taille = CLng("&H" & Block1)
+            ' The length is clamped to the bytes left in the file. A declared 500 with 120 bytes
+            ' remaining reads 120.
+            taille = CInt(Math.Min(CLng(taille), FS.Length - FS.Position))
+            Block1 = System.BitConverter.ToString(BR.ReadBytes(taille))
+            Block1 = Replace(Block1, "-", "")
+            clé = hex2xor(Block1)
+
+            ' These 4 bytes are always consumed, whatever their value, so that the 12 skipped bytes
+            ' and the next length land on their fixed positions.
+            Block1 = System.BitConverter.ToString(BR.ReadBytes(4))
+            Block1 = Replace(Block1, "-", "")
+            If Block1 <> "000000C1" Then
+            End If
+
+            ' This is a fixed-width gap. The next length prefix starts right after it.
+            BR.ReadBytes(12)
+
+            ' This block and the next are length-prefixed in the same way as the first. After the
+            ' second one, the reader is at the first section header.
+            Block1 = System.BitConverter.ToString(BR.ReadBytes(4))
+            Block1 = Replace(Block1, "-", "")
+            taille = CLng("&H" & Block1)
+            taille = CInt(Math.Min(CLng(taille), FS.Length - FS.Position))
+
+            'lecture rubrique
+            Block1 = System.BitConverter.ToString(BR.ReadBytes(taille))
+            Block1 = Replace(Block1, "-", "")
+            clé = hex2xor(Block1)
 
             Block1 = System.BitConverter.ToString(BR.ReadBytes(4))
             Block1 = Replace(Block1, "-", "")
-            idcompte = Block1
+            taille = CLng("&H" & Block1)
+            taille = CInt(Math.Min(CLng(taille), FS.Length - FS.Position))
 
-            Select Case idcompte
+            'lecture nom coffre
+            Block1 = System.BitConverter.ToString(BR.ReadBytes(taille))
+            Block1 = Replace(Block1, "-", "")
+            clé = hex2xor(Block1)
+            'On lit chaque bloc et passe au bloc suivant
+            While FS.Position < FS.Length
+                Block1 = System.BitConverter.ToString(BR.ReadBytes(4))
+                Block1 = Replace(Block1, "-", "")
+                id = Block1
+                ancienid = idcompte
 
-                Case "00000010"
-                    SkipHeaderSection(BR, id, idcompte)
-                Case "00000005"
-                    traitement_I00000005(BR, id, idcompte)
-                Case "00000003"
-                    traitement_I00000003(BR, id, idcompte)
-                Case "00000012"
-                    traitement_I00000012(BR, id, idcompte)
-                Case "00000004"
-                    traitement_I00000004(BR, id, idcompte)
-                Case "00000008"
-                    traitement_I00000008(BR, id, idcompte)
-                Case "00000002"
-                    traitement_I00000002(BR, id, idcompte)
-                Case "0000000D"
-                    traitement_I0000000D(BR, id, idcompte)
-                Case "00000011"
-                    ImportFieldValues(BR, id, idcompte)
-                Case "0000000A"
-                    traitement_I0000000A(BR, id, idcompte)
-                Case "0000000C"
-                    traitement_I0000000C(BR, id, idcompte)
-                Case "0000000F"
-                    traitement_I0000000F(BR, id, idcompte)
-                Case "0000000E"
-                    traitement_I0000000E(BR, id, idcompte)
-                Case "00000001"
-                    SkipFixedSection(BR, id, idcompte)
-                Case "00000009"
-                    traitement_I00000009(BR, id, idcompte)
+                Block1 = System.BitConverter.ToString(BR.ReadBytes(4))
+                Block1 = Replace(Block1, "-", "")
+                idcompte = Block1
 
-                ' An unknown type code ends the function at once with the default return value
-                ' Nothing, and no result tables are built. A header cut short at end of file gives
-                ' a code shorter than eight digits, which also lands here.
-                Case Else
-                    Exit Function
+                Select Case idcompte
 
-            End Select
+                    Case "00000010"
+                        SkipHeaderSection(BR, id, idcompte)
+                    Case "00000005"
+                        traitement_I00000005(BR, id, idcompte)
+                    Case "00000003"
+                        traitement_I00000003(BR, id, idcompte)
+                    Case "00000012"
+                        traitement_I00000012(BR, id, idcompte)
+                    Case "00000004"
+                        traitement_I00000004(BR, id, idcompte)
+                    Case "00000008"
+                        traitement_I00000008(BR, id, idcompte)
+                    Case "00000002"
+                        traitement_I00000002(BR, id, idcompte)
+                    Case "0000000D"
+                        traitement_I0000000D(BR, id, idcompte)
+                    Case "00000011"
+                        ImportFieldValues(BR, id, idcompte)
+                    Case "0000000A"
+                        traitement_I0000000A(BR, id, idcompte)
+                    Case "0000000C"
+                        traitement_I0000000C(BR, id, idcompte)
+                    Case "0000000F"
+                        traitement_I0000000F(BR, id, idcompte)
+                    Case "0000000E"
+                        traitement_I0000000E(BR, id, idcompte)
+                    Case "00000001"
+                        SkipFixedSection(BR, id, idcompte)
+                    Case "00000009"
+                        traitement_I00000009(BR, id, idcompte)
 
-        End While
+                    ' An unknown type code ends the function at once with the default return value
+                    ' Nothing, and no result tables are built. A header cut short at end of file gives
+                    ' a code shorter than eight digits, which also lands here.
+                    Case Else
+                        Exit Function
+
+                End Select
+
+            End While
+        Finally
+            FS.Close()
+        End Try
 
         DT = New DataTable
         DT.TableName = "IMMO"
@@ -923,7 +927,6 @@ Partial Public Class ExportPRIREMEX
         dsPriremex.Tables.Remove("I00000011")
         dsPriremex.Tables.Remove("I0000000A")
         dsPriremex.Tables.Remove("I0000000C")
-        FS.Close()
         ' The list holds every object built above, in the order the tables were processed.
         Analyse_IMMOS = Liste
 

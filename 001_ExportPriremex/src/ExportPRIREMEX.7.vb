@@ -86,89 +86,93 @@ Partial Public Class ExportPRIREMEX
         nom_fichier = CStr(resultSplit(tailleSplitFichier - 1))
         Rem Récupérer le fichier contenant la base de données
         fs_Relais = File.Open(fichier, FileMode.Open, FileAccess.Read)
-        fs_Relais.Seek(0, SeekOrigin.Begin)
-        br = New BinaryReader(fs_Relais)
+        Try
+            fs_Relais.Seek(0, SeekOrigin.Begin)
+            br = New BinaryReader(fs_Relais)
 
-        'lire les trois premieres 3 octets 233320 + nb total + violet 33 00 00 00
-        reponse = BitConverter.ToString(br.ReadBytes(3))
-        reponse = Replace(reponse, "-", "")
-        If reponse <> "233320" Then
-            Exit Function
-        End If
-        ' Lengths are four bytes, most significant first. For example, 00 00 01 2C gives
-        ' "0000012C", which is 300.
-        reponse = BitConverter.ToString(br.ReadBytes(4))
-        reponse = Replace(reponse, "-", "")
-        tailleRef = CLng("&H" & reponse)
-        reponse = BitConverter.ToString(LireOctets(br, tailleRef))
-        reponse = Replace(reponse, "-", "")
-        valeur = hex2xor(reponse)
-        Rem couleur  de la cle (000000C1)
-        reponse = BitConverter.ToString(br.ReadBytes(4))
-        reponse = Replace(reponse, "-", "")
-        If reponse <> "000000C1" Then
-        End If
-        Rem avoir le nombre d'octets à lire
-        br.ReadBytes(12)
-        reponse = BitConverter.ToString(br.ReadBytes(4))
-        reponse = Replace(reponse, "-", "")
-        tailleRef = CLng("&H" & reponse)
-        Rem Lire la référence 
-        reponse = BitConverter.ToString(LireOctets(br, tailleRef))
-        reponse = Replace(reponse, "-", "")
-        valeur = hex2xor(reponse)
-        Rem couleur bleu de la cle (FF000080)
-        reponse = BitConverter.ToString(br.ReadBytes(4))
-        reponse = Replace(reponse, "-", "")
-        tailleRef = CLng("&H" & reponse)
-        Rem Lire la référence
-        reponse = BitConverter.ToString(LireOctets(br, tailleRef))
-        reponse = Replace(reponse, "-", "")
-        valeur = hex2xor(reponse)
-        Rem Faire une boucle jusqu'à ce que position du fichier soit égale à sa longueur
-        id = 0
+            'lire les trois premieres 3 octets 233320 + nb total + violet 33 00 00 00
+            reponse = BitConverter.ToString(br.ReadBytes(3))
+            reponse = Replace(reponse, "-", "")
+            If reponse <> "233320" Then
+                Exit Function
+            End If
+            ' Lengths are four bytes, most significant first. For example, 00 00 01 2C gives
+            ' "0000012C", which is 300.
+            reponse = BitConverter.ToString(br.ReadBytes(4))
+            reponse = Replace(reponse, "-", "")
+            tailleRef = CLng("&H" & reponse)
+            reponse = BitConverter.ToString(LireOctets(br, tailleRef))
+            reponse = Replace(reponse, "-", "")
+            valeur = hex2xor(reponse)
+            Rem couleur  de la cle (000000C1)
+            reponse = BitConverter.ToString(br.ReadBytes(4))
+            reponse = Replace(reponse, "-", "")
+            If reponse <> "000000C1" Then
+            End If
+            Rem avoir le nombre d'octets à lire
+            br.ReadBytes(12)
+            reponse = BitConverter.ToString(br.ReadBytes(4))
+            reponse = Replace(reponse, "-", "")
+            tailleRef = CLng("&H" & reponse)
+            Rem Lire la référence 
+            reponse = BitConverter.ToString(LireOctets(br, tailleRef))
+            reponse = Replace(reponse, "-", "")
+            valeur = hex2xor(reponse)
+            Rem couleur bleu de la cle (FF000080)
+            reponse = BitConverter.ToString(br.ReadBytes(4))
+            reponse = Replace(reponse, "-", "")
+            tailleRef = CLng("&H" & reponse)
+            Rem Lire la référence
+            reponse = BitConverter.ToString(LireOctets(br, tailleRef))
+            reponse = Replace(reponse, "-", "")
+            valeur = hex2xor(reponse)
+            Rem Faire une boucle jusqu'à ce que position du fichier soit égale à sa longueur
+            id = 0
 recommencez:
-        ' Each section starts with two four-byte values read as hex text, most significant byte
-        ' first; the second one picks the handler. An id not listed here returns Nothing from the
-        ' whole function, dropping everything parsed so far. A known id jumps back to recommencez
-        ' so the end-of-file test runs again.
-        While fs_Relais.Position < fs_Relais.Length
-            reponse = BitConverter.ToString(br.ReadBytes(4))
-            reponse = Replace(reponse, "-", "")
-            type_section = reponse
-            ancienne_section = nom_section
+            ' Each section starts with two four-byte values read as hex text, most significant byte
+            ' first; the second one picks the handler. An id not listed here returns Nothing from the
+            ' whole function, dropping everything parsed so far. A known id jumps back to recommencez
+            ' so the end-of-file test runs again.
+            While fs_Relais.Position < fs_Relais.Length
+                reponse = BitConverter.ToString(br.ReadBytes(4))
+                reponse = Replace(reponse, "-", "")
+                type_section = reponse
+                ancienne_section = nom_section
 
-            reponse = BitConverter.ToString(br.ReadBytes(4))
-            reponse = Replace(reponse, "-", "")
-            nom_section = reponse
-            Select Case nom_section
-                Case "00000019"
-                    ' The first header value is passed into the handler's numero_section
-                    ' parameter, so it is what lands in Numero_section and what Ref_Sous_Section
-                    ' references are later matched against.
-                    traitement_A00000019(br, type_section, nom_section)
-                    GoTo recommencez
-                Case "0000002A"
-                    traitement_A0000002A(br, type_section, nom_section)
-                    GoTo recommencez
-                Case "00000002"
+                reponse = BitConverter.ToString(br.ReadBytes(4))
+                reponse = Replace(reponse, "-", "")
+                nom_section = reponse
+                Select Case nom_section
+                    Case "00000019"
+                        ' The first header value is passed into the handler's numero_section
+                        ' parameter, so it is what lands in Numero_section and what Ref_Sous_Section
+                        ' references are later matched against.
+                        traitement_A00000019(br, type_section, nom_section)
+                        GoTo recommencez
+                    Case "0000002A"
+                        traitement_A0000002A(br, type_section, nom_section)
+                        GoTo recommencez
+                    Case "00000002"
 
-                    traitement_A00000002(br, type_section, nom_section)
-                    GoTo recommencez
-                Case "00000001"
-                    traitement_A00000001(br, type_section, nom_section)
-                    GoTo recommencez
-                Case "0000001A"
-                    traitement_A0000001A(br, type_section, nom_section)
-                    GoTo recommencez
+                        traitement_A00000002(br, type_section, nom_section)
+                        GoTo recommencez
+                    Case "00000001"
+                        traitement_A00000001(br, type_section, nom_section)
+                        GoTo recommencez
+                    Case "0000001A"
+                        traitement_A0000001A(br, type_section, nom_section)
+                        GoTo recommencez
 
-                Case "00000028"
-                    traitement_A00000028(br, type_section, nom_section)
-                    GoTo recommencez
-                Case Else
-                    Exit Function
-            End Select
-        End While
+                    Case "00000028"
+                        traitement_A00000028(br, type_section, nom_section)
+                        GoTo recommencez
+                    Case Else
+                        Exit Function
+                End Select
+            End While
+        Finally
+            fs_Relais.Close()
+        End Try
 
 
         'traitement des tables A0000001A par table associé*****

@@ -212,127 +212,131 @@ Partial Public Class ExportPRIREMEX
         Dim fs_compt As FileStream
         Dim br_compt As BinaryReader
         fs_compt = File.Open(fichier, FileMode.Open, FileAccess.Read)
-        fs_compt.Seek(0, SeekOrigin.Begin)
-        br_compt = New BinaryReader(fs_compt)
+        Try
+            fs_compt.Seek(0, SeekOrigin.Begin)
+            br_compt = New BinaryReader(fs_compt)
 
 
-        ' ToString gives "AA-BB-CC", and removing the dashes leaves plain hex digits to compare
-        ' against the expected signature of the first three bytes.
-        Dim Struct = BitConverter.ToString(br_compt.ReadBytes(3))
-        Struct = Replace(Struct, "-", "")
-        If Struct <> "233320" Then
-            Exit Function
-        End If
-        'FileHeader
-        Struct = BitConverter.ToString(br_compt.ReadBytes(4))
-        Struct = Replace(Struct, "-", "")
-        ' The four length bytes are read big-endian as hex digits. For example, 00 00 01 0A gives
-        ' "0000010A", which is 266 bytes.
-        longueur_lue = CLng("&H" & Struct)
-        ' A length below zero or longer than the bytes left ends the parse with Nothing before
-        ' anything is read past the end of the file.
-        If longueur_lue < 0 OrElse longueur_lue > fs_compt.Length - fs_compt.Position Then
-            Exit Function
-        End If
-        longueur = longueur_lue
-        Struct = BitConverter.ToString(br_compt.ReadBytes(longueur))
-        Struct = Replace(Struct, "-", "")
-        champs = hex2xor(Struct)
-        'definitions
-        Struct = BitConverter.ToString(br_compt.ReadBytes(4))
-        Struct = Replace(Struct, "-", "")
-        'Vient la clé de cryptage de la structure
-        br_compt.ReadBytes(12)
-        'Lecture du nom de la structure
-        Struct = BitConverter.ToString(br_compt.ReadBytes(4))
-        Struct = Replace(Struct, "-", "")
-        longueur_lue = CLng("&H" & Struct)
-        If longueur_lue < 0 OrElse longueur_lue > fs_compt.Length - fs_compt.Position Then
-            Exit Function
-        End If
-        longueur = longueur_lue
-        Struct = BitConverter.ToString(br_compt.ReadBytes(longueur))
-        Struct = Replace(Struct, "-", "")
-        champs = hex2xor(Struct)
-        Struct = BitConverter.ToString(br_compt.ReadBytes(4))
-        Struct = Replace(Struct, "-", "")
-        longueur_lue = CLng("&H" & Struct)
-        If longueur_lue < 0 OrElse longueur_lue > fs_compt.Length - fs_compt.Position Then
-            Exit Function
-        End If
-        longueur = longueur_lue
-        Struct = BitConverter.ToString(br_compt.ReadBytes(longueur))
-        Struct = Replace(Struct, "-", "")
-        champs = hex2xor(Struct)
-
-        ' Each block starts with a 4-byte section number and a 4-byte type code. The handler for
-        ' that type must consume the rest of the block, so that the next read lands on the next
-        ' block's header.
-        While fs_compt.Position < fs_compt.Length
-
+            ' ToString gives "AA-BB-CC", and removing the dashes leaves plain hex digits to compare
+            ' against the expected signature of the first three bytes.
+            Dim Struct = BitConverter.ToString(br_compt.ReadBytes(3))
+            Struct = Replace(Struct, "-", "")
+            If Struct <> "233320" Then
+                Exit Function
+            End If
+            'FileHeader
             Struct = BitConverter.ToString(br_compt.ReadBytes(4))
             Struct = Replace(Struct, "-", "")
-            str_num_2 = str_num
-            str_num = Struct
-            champs_enrg_2 = champs_enrg
-
+            ' The four length bytes are read big-endian as hex digits. For example, 00 00 01 0A gives
+            ' "0000010A", which is 266 bytes.
+            longueur_lue = CLng("&H" & Struct)
+            ' A length below zero or longer than the bytes left ends the parse with Nothing before
+            ' anything is read past the end of the file.
+            If longueur_lue < 0 OrElse longueur_lue > fs_compt.Length - fs_compt.Position Then
+                Exit Function
+            End If
+            longueur = longueur_lue
+            Struct = BitConverter.ToString(br_compt.ReadBytes(longueur))
+            Struct = Replace(Struct, "-", "")
+            champs = hex2xor(Struct)
+            'definitions
             Struct = BitConverter.ToString(br_compt.ReadBytes(4))
             Struct = Replace(Struct, "-", "")
-            champs_enrg = Struct
+            'Vient la clé de cryptage de la structure
+            br_compt.ReadBytes(12)
+            'Lecture du nom de la structure
+            Struct = BitConverter.ToString(br_compt.ReadBytes(4))
+            Struct = Replace(Struct, "-", "")
+            longueur_lue = CLng("&H" & Struct)
+            If longueur_lue < 0 OrElse longueur_lue > fs_compt.Length - fs_compt.Position Then
+                Exit Function
+            End If
+            longueur = longueur_lue
+            Struct = BitConverter.ToString(br_compt.ReadBytes(longueur))
+            Struct = Replace(Struct, "-", "")
+            champs = hex2xor(Struct)
+            Struct = BitConverter.ToString(br_compt.ReadBytes(4))
+            Struct = Replace(Struct, "-", "")
+            longueur_lue = CLng("&H" & Struct)
+            If longueur_lue < 0 OrElse longueur_lue > fs_compt.Length - fs_compt.Position Then
+                Exit Function
+            End If
+            longueur = longueur_lue
+            Struct = BitConverter.ToString(br_compt.ReadBytes(longueur))
+            Struct = Replace(Struct, "-", "")
+            champs = hex2xor(Struct)
 
-            Select Case champs_enrg
-                Case "00000016"
-                    traitement_00000016(br_compt, str_num, champs_enrg)
-                Case "0000000E"
-                    traitement_0000000E(br_compt, str_num, champs_enrg)
-                Case "00000017"
-                    traitement_00000017(br_compt, str_num, champs_enrg)
+            ' Each block starts with a 4-byte section number and a 4-byte type code. The handler for
+            ' that type must consume the rest of the block, so that the next read lands on the next
+            ' block's header.
+            While fs_compt.Position < fs_compt.Length
 
-                Case "00000018"
-                    traitement_00000018(br_compt, str_num, champs_enrg)
-                Case "0000001A"
-                    traitement_0000001A(br_compt, str_num, champs_enrg, T_collectif)
-                Case "0000001B"
-                    traitement_0000001B(br_compt, str_num, champs_enrg)
-                Case "0000001C"
-                    traitement_0000001C(br_compt, str_num, champs_enrg)
-                Case "0000001D"
-                    traitement_0000001D(br_compt, str_num, champs_enrg)
-                Case "0000001E"
-                    traitement_0000001E(br_compt, str_num, champs_enrg)
-                Case "0000001F"
-                    traitement_0000001F(br_compt, str_num, champs_enrg)
-                Case "00000020"
-                    ImportStandardRecord(br_compt, str_num, champs_enrg)
-                Case "00000026"
-                    ReadFieldEntry(br_compt, str_num, champs_enrg)
-                Case "00000028"
-                    traitement_00000028(br_compt, str_num, champs_enrg)
-                Case "00000034"
-                    ImportExtendedRecord(br_compt, str_num, champs_enrg)
-                Case "00000023"
-                    traitement_00000023(br_compt, str_num, champs_enrg)
-                Case "00000039"
-                    traitement_00000039(br_compt, str_num, champs_enrg)
-                Case "00000038"
-                    AddTaggedValueRow(br_compt, str_num, champs_enrg)
-                Case "00000025"
-                    ImportValueListAlternate(br_compt, str_num, champs_enrg)
-                Case "00000032"
-                    SkipVariableRecord(br_compt, str_num, champs_enrg)
-                Case "0000000D"
-                    traitement_0000000D(br_compt, str_num, champs_enrg)
-                Case "0000002E"
-                    traitement_0000002E(br_compt, str_num, champs_enrg)
-                Case "0000003C"
-                    traitement_0000003C(br_compt, str_num, champs_enrg)
-                ' An unknown type code ends the whole parse with Nothing, and every row collected
-                ' so far is dropped.
-                Case Else
-                    Exit Function
-            End Select
+                Struct = BitConverter.ToString(br_compt.ReadBytes(4))
+                Struct = Replace(Struct, "-", "")
+                str_num_2 = str_num
+                str_num = Struct
+                champs_enrg_2 = champs_enrg
 
-        End While
+                Struct = BitConverter.ToString(br_compt.ReadBytes(4))
+                Struct = Replace(Struct, "-", "")
+                champs_enrg = Struct
+
+                Select Case champs_enrg
+                    Case "00000016"
+                        traitement_00000016(br_compt, str_num, champs_enrg)
+                    Case "0000000E"
+                        traitement_0000000E(br_compt, str_num, champs_enrg)
+                    Case "00000017"
+                        traitement_00000017(br_compt, str_num, champs_enrg)
+
+                    Case "00000018"
+                        traitement_00000018(br_compt, str_num, champs_enrg)
+                    Case "0000001A"
+                        traitement_0000001A(br_compt, str_num, champs_enrg, T_collectif)
+                    Case "0000001B"
+                        traitement_0000001B(br_compt, str_num, champs_enrg)
+                    Case "0000001C"
+                        traitement_0000001C(br_compt, str_num, champs_enrg)
+                    Case "0000001D"
+                        traitement_0000001D(br_compt, str_num, champs_enrg)
+                    Case "0000001E"
+                        traitement_0000001E(br_compt, str_num, champs_enrg)
+                    Case "0000001F"
+                        traitement_0000001F(br_compt, str_num, champs_enrg)
+                    Case "00000020"
+                        ImportStandardRecord(br_compt, str_num, champs_enrg)
+                    Case "00000026"
+                        ReadFieldEntry(br_compt, str_num, champs_enrg)
+                    Case "00000028"
+                        traitement_00000028(br_compt, str_num, champs_enrg)
+                    Case "00000034"
+                        ImportExtendedRecord(br_compt, str_num, champs_enrg)
+                    Case "00000023"
+                        traitement_00000023(br_compt, str_num, champs_enrg)
+                    Case "00000039"
+                        traitement_00000039(br_compt, str_num, champs_enrg)
+                    Case "00000038"
+                        AddTaggedValueRow(br_compt, str_num, champs_enrg)
+                    Case "00000025"
+                        ImportValueListAlternate(br_compt, str_num, champs_enrg)
+                    Case "00000032"
+                        SkipVariableRecord(br_compt, str_num, champs_enrg)
+                    Case "0000000D"
+                        traitement_0000000D(br_compt, str_num, champs_enrg)
+                    Case "0000002E"
+                        traitement_0000002E(br_compt, str_num, champs_enrg)
+                    Case "0000003C"
+                        traitement_0000003C(br_compt, str_num, champs_enrg)
+                    ' An unknown type code ends the whole parse with Nothing, and every row collected
+                    ' so far is dropped.
+                    Case Else
+                        Exit Function
+                End Select
+
+            End While
+        Finally
+            fs_compt.Close()
+        End Try
 
 
         Dim T As DataTable
@@ -538,7 +542,6 @@ Partial Public Class ExportPRIREMEX
         Next
 
 
-        fs_compt.Close()
         Return arrayList_pcg
 
     End Function

@@ -3,7 +3,7 @@ Imports System.IO
 Public Class ComptaTests
     Private ReadOnly dossier As String = Path.Combine(Path.GetTempPath(), "priremex-" & Guid.NewGuid().ToString("N"))
 
-    ' A parse that returns Nothing leaves its file open, so each input gets its own name.
+    ' Each input gets its own name.
     Private Function Ecrire(f As PriremexFile, Optional nom As String = "compta") As String
         Dim chemin = Path.Combine(dossier, nom)
         f.Save(chemin)
@@ -44,6 +44,8 @@ Public Class ComptaTests
         Assert.Null(ExportPRIREMEX.Analyse_COMPTA(Ecrire(mauvaiseSignature, "signature")))
         Assert.Null(ExportPRIREMEX.Analyse_COMPTA(Ecrire(mauvaiseLongueur, "longueur")))
         Assert.Null(ExportPRIREMEX.Analyse_COMPTA(Ecrire(typeInconnu, "type")))
+        ' The file is released on these early returns too, so it can be read again.
+        Assert.Null(ExportPRIREMEX.Analyse_COMPTA(Path.Combine(dossier, "signature")))
     End Sub
 
     <Fact>
@@ -65,6 +67,8 @@ Public Class ComptaTests
         Dim associes = ExportPRIREMEX.Export_Associe(chemin).Cast(Of ExportPRIREMEX.Champs_associes)().ToList()
 
         Assert.Equal(2, associes.Count)
+        ' The file is released, so a second call reads it again.
+        Assert.Equal(2, ExportPRIREMEX.Export_Associe(chemin).Count)
         Dim martin = associes(0), durand = associes(1)
         Assert.All(associes, Sub(a) Assert.Equal("Dossier1", a.NumeroDossier))
         Assert.Equal({"Martin", "Claire", "12 rue des Lilas", "Lyon", "100", "100", "60", New Date(1980, 5, 2).ToString("d")},
