@@ -435,7 +435,7 @@ suite:
         val = ""
         tmp = BitConverter.ToString(ReadBlock(br, Lg_champ))
         tmp = Replace(tmp, "-", "")
-        val = hex2xor(tmp)
+        val2 = hex2xor(tmp)
 
         tmp = BitConverter.ToString(br.ReadBytes(4))
         tmp = Replace(tmp, "-", "")
