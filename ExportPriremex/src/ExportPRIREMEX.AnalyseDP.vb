@@ -18,12 +18,10 @@ Partial Public Class ExportPRIREMEX
         Dim tdossiers As Integer = 0
 
         Dim StrPlace As String
-        Dim sgafvalues As Integer = 0
         Dim mdur As String
         ' This is the only object returned. Members whose names never appear in the record
         ' keep their default values.
         Dim champs_sgafvalue As New Champs_DP
-        Dim dtestring As Date
         Dim Dte As Double
         Dim NomPrenomDG As String = ""
         ' The record must begin with this six-character signature. Otherwise the result is

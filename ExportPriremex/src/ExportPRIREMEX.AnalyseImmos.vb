@@ -16,13 +16,7 @@ Partial Public Class ExportPRIREMEX
         Dim clé As String
         Dim ancienid As String
         Dim id As String
-        Dim cpt1 As Integer = 0
-        Dim cpt2 As Integer = 0
-        Dim nb_section As Integer = 0
-        Dim nb As Integer = 0
-        Dim supprime As Integer = 0
         Dim Block1 As String
-        Dim Liste_taille As New ArrayList
         Dim DR As DataRow
         Dim DT As DataTable
         Dim Champs As DataRow()

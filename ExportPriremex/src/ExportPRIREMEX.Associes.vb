@@ -7,14 +7,8 @@ Partial Public Class ExportPRIREMEX
         Dim reponse, nom_section, type_section, ancienne_section As String
         Dim tailleRef As Integer = 0
         Dim valeur1 As String
-        Dim flag_DV As Integer = 0
-        Dim flag_C As Integer = 0
-        Dim flag_B As Integer = 0
-        Dim flag_E As Integer = 0
-        Dim flag_ea As Integer = 0
         Dim tableEx As DataTable
         Dim data_row As DataRow
-        Dim liste_Horaires As New ArrayList
         Dim ligne_associes() As DataRow
         Dim nom_fichier As String
         Dim fs_Relais As FileStream

@@ -27,7 +27,7 @@ Partial Public Class ExportPRIREMEX
     ''' aligned for the next section.
     ''' </summary>
     Private Shared Sub traitement_0000003C(br As BinaryReader, numero_section As String, type_section As String)
-        Dim Lg_champ As Integer = 0, i2 As String, Nom_champ = "", aPointer As Integer = 0, aUnknown As Integer = 0, anUnknown As Integer = 0, aVal As String
+        Dim Lg_champ As Integer = 0
 
         'LG champ code 00000002
         Dim tmp = BitConverter.ToString(br.ReadBytes(4))
@@ -75,12 +75,11 @@ Partial Public Class ExportPRIREMEX
         tmp = BitConverter.ToString(br.ReadBytes(4))
         tmp = Replace(tmp, "-", "")
 
-        Dim row As DataRow
 
     End Sub
 
     Private Shared Sub AddTaggedValueRow(br As BinaryReader, numero_section As String, type_section As String, Optional table As String = "T00000038")
-        Dim Lg_champ As Integer = 0, Nom_champ As String = ""
+        Dim Nom_champ As String = ""
         Dim val As String
         Dim Ref_Sous_Section As String = ""
 
@@ -121,7 +120,7 @@ Partial Public Class ExportPRIREMEX
     ''' and 0 reads nothing further.
     ''' </summary>
     Private Shared Sub SkipVariableRecord(br As BinaryReader, numero_section As String, type_section As String)
-        Dim Lg_champ As Integer = 0, i2 As String, Nom_champ = "", aPointer As Integer = 0, aUnknown As Integer = 0, anUnknown As Integer = 0, aVal As String
+        Dim Lg_champ As Integer = 0
         Dim tmp As String = BitConverter.ToString(br.ReadBytes(4))
         tmp = Replace(tmp, "-", "")
         If tmp = "00000002" Then
@@ -180,7 +179,6 @@ Partial Public Class ExportPRIREMEX
                 tmp = Replace(tmp, "-", "")
             Next
         End If
-        Dim row As DataRow
 
     End Sub
 

@@ -19,10 +19,7 @@ Partial Public Class ExportPRIREMEX
     Private Shared Sub ImportStandardRecord(ByVal br As System.IO.BinaryReader, ByVal numero_section As String, ByVal type_section As String)
         Dim compteur_data As Integer = 0
         Dim valeur_lue As String
-        Dim compteur_mult_lt_hd As Integer = 0
-        Dim compteur_lt As Integer = 0
         Dim val_hexa As String
-        Dim compteur_mult_hd As Integer = 0
         Dim nom_champ As String
         Dim montant_transaction As String
         Dim objet_transaction As String
@@ -265,10 +262,7 @@ Partial Public Class ExportPRIREMEX
     Private Shared Sub ImportExtendedRecord(ByVal br As System.IO.BinaryReader, ByVal numero_section As String, ByVal type_section As String)
         Dim compteur_data As Integer = 0
         Dim valeur_lue As String
-        Dim compteur_mult_lt_hd As Integer = 0
-        Dim compteur_lt As Integer = 0
         Dim val_hexa As String
-        Dim compteur_mult_hd As Integer = 0
         Dim nom_champ As String
         Dim montant_transaction As String
         Dim objet_transaction As String

@@ -7,17 +7,10 @@ Partial Public Class ExportPRIREMEX
     Private Shared Sub SkipHeaderSection(ByVal br As BinaryReader, ByVal numero_section As String, ByVal type_section As String)
 
         Dim hexValue As String
-        Dim valeur_champ As String
-        Dim code_banque As String
-        Dim code_bureau_guichet As String
 
         Dim taille As Integer
-        Dim compteur As Integer
-        Dim dr_I00000010 As System.Data.DataRow
 
-        Dim nom_champ As String
         taille = 0
-        Dim i As Integer
         Dim j As Integer
         ' entete de sous-section 
         'FFFF8000
@@ -77,16 +70,10 @@ Partial Public Class ExportPRIREMEX
 
         Dim hexValue As String
         Dim valeur_champ As String
-        Dim code_banque As String
-        Dim code_bureau_guichet As String
 
         Dim taille As Integer
-        Dim compteur As Integer
-        Dim dr_I0000000F As System.Data.DataRow
 
-        Dim nom_champ As String
         taille = 0
-        Dim i As Integer
         Dim j As Integer
         ' entete de sous-section 
         'FFFF8000
@@ -137,15 +124,9 @@ Partial Public Class ExportPRIREMEX
 
         Dim hexValue As String
         Dim valeur_champ As String
-        Dim code_banque As String
-        Dim code_bureau_guichet As String
         Dim taille As Integer
-        Dim compteur As Integer
-        Dim dr_I0000000E As System.Data.DataRow
 
-        Dim nom_champ As String
         taille = 0
-        Dim i As Integer
         Dim j As Integer
         ' entete de sous-section 
         'FFFF8000
@@ -195,18 +176,10 @@ Partial Public Class ExportPRIREMEX
     Private Shared Sub SkipFixedSection(ByVal br As BinaryReader, ByVal numero_section As String, ByVal type_section As String)
 
         Dim hexValue As String
-        Dim valeur_champ As String
-        Dim code_banque As String
-        Dim code_bureau_guichet As String
 
         Dim taille As Integer
-        Dim compteur As Integer
-        Dim dr_I00000001 As System.Data.DataRow
 
-        Dim nom_champ As String
         taille = 0
-        Dim i As Integer
-        Dim j As Integer
         ' entete de sous-section 
         'FFFF8000
         hexValue = System.BitConverter.ToString(br.ReadBytes(4))
@@ -238,16 +211,11 @@ Partial Public Class ExportPRIREMEX
 
         Dim hexValue As String
         Dim valeur_champ As String
-        Dim code_banque As String
-        Dim code_bureau_guichet As String
 
         Dim taille As Integer
-        Dim compteur As Integer
-        Dim dr_I00000009 As System.Data.DataRow
 
         Dim nom_champ As String
         taille = 0
-        Dim i As Integer
         Dim j As Integer
         ' entete de sous-section 
         'FFFF8000
@@ -300,18 +268,14 @@ Partial Public Class ExportPRIREMEX
 
         Dim hexValue As String
         Dim valeur_champ As String
-        Dim code_banque As String
-        Dim code_bureau_guichet As String
 
         Dim taille As Integer
-        Dim compteur As Integer
         Dim dr_I00000011 As System.Data.DataRow
 
         Dim nom_champ As String
         Dim nom_champ_reel As String
         Dim ch As String
         Dim PPP As String
-        Dim i As Integer
         Dim j As Integer
         taille = 0
         ' entete de sous-section 
@@ -398,19 +362,13 @@ Partial Public Class ExportPRIREMEX
     Private Shared Sub traitement_I00000005(ByVal br As BinaryReader, ByVal numero_section As String, ByVal type_section As String)
 
         Dim hexValue As String
-        Dim code_banque As String
-        Dim code_bureau_guichet As String
 
         Dim taille As Integer
-        Dim compteur As Integer
         Dim dr_I00005 As System.Data.DataRow
 
-        Dim nom_champ As String
         Dim nom_champ_reel As String
         Dim valeur_champ As String
         Dim valeur_champ2 As String
-        Dim i As Integer
-        Dim j As Integer
         taille = 0
         ' entete de champ       '00009503
         hexValue = System.BitConverter.ToString(br.ReadBytes(4))
@@ -435,17 +393,11 @@ Partial Public Class ExportPRIREMEX
 
     Public Shared Sub traitement_I00000003(ByVal br As BinaryReader, ByVal numero_section As String, ByVal type_section As String, Optional ByVal table As String = "I00000003")
         Dim hexValue As String
-        Dim valeur_champ As String
-        Dim code_libelle As String
-        Dim code_jal As String
         Dim taille As Integer
-        Dim compteur As Integer
         Dim nb_sous_sous_sections As Integer = 0
-        Dim fin_champ As Integer = 0
-        Dim j As Integer = 0
         Dim dr_i00003 As DataRow
         Dim nom_champ As String
-        Dim ch, ref_sous_section, code_ref_sous_section As String
+        Dim ch, ref_sous_section As String
         ' entete de sous-section 
         'FFFF8000
         hexValue = System.BitConverter.ToString(br.ReadBytes(4))
@@ -529,19 +481,15 @@ Partial Public Class ExportPRIREMEX
         Dim hexValue As String
         Dim valeur_champ As String
         Dim code_banque As String
-        Dim code_bureau_guichet As String
 
         Dim taille As Integer
-        Dim compteur As Integer
-        Dim i As Integer = 0
-        Dim c As Integer
         Dim k As Integer = 0
         Dim nb_sous_sous_sections As Integer
         Dim dr_I0000000A As System.Data.DataRow
         Dim cus As String
         Dim Ref_1, Ref_2, Ref_3 As String
 
-        Dim nom_champ, ref_sous_section As String
+        Dim ref_sous_section As String
         ' entete de sous-section 
         'FFFF8000
         hexValue = System.BitConverter.ToString(br.ReadBytes(4))

@@ -8,10 +8,7 @@ Partial Public Class ExportPRIREMEX
     ''' </summary>
     Public Shared Sub traitement_I00000004(ByVal br As BinaryReader, ByVal numero_section As String, ByVal type_section As String)
         Dim num1 As String
-        Dim i As Integer = 0
         Dim num As Integer = 0
-        Dim num5 As Integer = 0
-        Dim num2 As Integer = 0
         Dim str6, Ref_ssSection As String
         ' BitConverter.ToString joins bytes with dashes in stream order, so once the dashes are
         ' removed the hex reads big-endian. For example, bytes 00 00 01 2C give "0000012C", which
@@ -47,11 +44,8 @@ Partial Public Class ExportPRIREMEX
     ''' next section starts at the right offset.
     ''' </summary>
     Public Shared Sub traitement_I00000012(ByVal br As BinaryReader, ByVal numero_section As String, ByVal type_section As String)
-        Dim str6, Ref_ssSection As String
-        Dim i As Integer = 0
+        Dim Ref_ssSection As String
         Dim num As Integer = 0
-        Dim num5 As Integer = 0
-        Dim num2 As Integer = 0
         Dim str5 As String = BitConverter.ToString(br.ReadBytes(4))
         str5 = Replace(str5, "-", "")
         ' Any other first word shows a message box that blocks until it is dismissed, and reading
@@ -81,9 +75,6 @@ Partial Public Class ExportPRIREMEX
     Public Shared Sub traitement_I00000008(ByVal br As BinaryReader, ByVal numero_section As String, ByVal type_section As String)
         Dim num1 As String
         Dim i As Integer = 0
-        Dim num As Integer = 0
-        Dim num5 As Integer = 0
-        Dim num2 As Integer = 0
         Dim str6, Ref_ssSection As String
         Dim str5 As String = BitConverter.ToString(br.ReadBytes(4))
         str5 = Replace(str5, "-", "")
@@ -112,8 +103,6 @@ Partial Public Class ExportPRIREMEX
     Public Shared Sub traitement_I00000002(ByVal br As BinaryReader, ByVal numero_section As String, ByVal type_section As String, Optional ByVal table As String = "I00000002")
         Dim Ref_ssSection As String
         Dim i As Integer = 0
-        Dim num As Integer = 0
-        Dim num5 As Integer = 0
         Dim num2 As Integer = 0
         Dim str6 As String = ""
         Dim str5 As String = BitConverter.ToString(br.ReadBytes(4))

@@ -110,7 +110,6 @@ Partial Public Class ExportPRIREMEX
         '-----------------------------------------------------------------------------
         Dim PosVirgule As Integer
         Dim Suite As String
-        Dim Partie_Entiere As String
         Dim Partie_Decimale As String
         Dim MontantL As Long
         Dim MontantD As Double
