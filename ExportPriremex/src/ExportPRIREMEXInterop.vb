@@ -13,14 +13,11 @@ Public Class ExportPRIREMEXInterop
     <System.Runtime.InteropServices.ClassInterface(System.Runtime.InteropServices.ClassInterfaceType.None)> _
     Public Class ExportPRIREMEXInterop2
         Implements iExportPRIREMEXInterop
-#Region "UDEtatWS"
         ''' <summary>
         ''' COM activation needs this public parameterless constructor.
         ''' </summary>
         Public Sub New()
         End Sub
-#End Region
-#Region "Begin_Interface_pattern"
         ''' <summary>
         ''' Each member only forwards to a shared method of ExportPRIREMEX, so instances hold no state.
         ''' </summary>
@@ -36,19 +33,6 @@ Public Class ExportPRIREMEXInterop
         Public Function TraitementDospermanent(ByVal IPL As String) As ExportPRIREMEX.iExportArray Implements iExportPRIREMEXInterop.TraitementDospermanent
             Return ExportPRIREMEX.TraitementDP(IPL)
         End Function
-
-
-#End Region
-#Region "Member"
-#Region "Field"
-#End Region
-#Region "AccessField"
-#End Region
-#End Region
-#Region "Destructeur_IDisposable"
-#Region "IDisposable"
-#End Region
-#End Region
 
     End Class
 
