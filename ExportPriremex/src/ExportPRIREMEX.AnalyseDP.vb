@@ -1,5 +1,3 @@
-Imports System.Data.DataTable
-Imports System.Data.SqlClient
 Partial Public Class ExportPRIREMEX
 
     ''' <summary>

@@ -1,6 +1,4 @@
 Imports System.IO
-Imports System.Data
-Imports System.IO.Compression
 
 Partial Public Class ExportPRIREMEX
     ''' <summary>

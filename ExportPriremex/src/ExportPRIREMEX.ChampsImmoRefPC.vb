@@ -1,8 +1,3 @@
-#Region "Imports"
-Imports System
-Imports System.Data.OleDb
-#End Region
-
 Partial Public Class ExportPRIREMEX
 
 #Region "Interface"

@@ -1,7 +1,4 @@
 Imports System.IO
-Imports System.Xml.Serialization
-Imports System.Data.SqlClient
-Imports Microsoft.Win32
 Partial Public Class ExportPRIREMEX
 
     Private Shared Sub SkipHeaderSection(ByVal br As BinaryReader, ByVal numero_section As String, ByVal type_section As String)
