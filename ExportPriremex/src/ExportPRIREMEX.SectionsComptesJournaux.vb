@@ -16,7 +16,7 @@ Partial Public Class ExportPRIREMEX
         Michaine = Replace(Michaine, "-", "")
         Michaine = System.BitConverter.ToString(br.ReadBytes(4))
         Michaine = Replace(Michaine, "-", "")
-        Dim Mich As String = Michaine
+        Dim ref_sous_section As String = Michaine
 
         Michaine = System.BitConverter.ToString(br.ReadBytes(4))
         Michaine = Replace(Michaine, "-", "")
@@ -36,7 +36,7 @@ Partial Public Class ExportPRIREMEX
         For j As Integer = 1 To Len(Michaine) Step 2
             Mich1 = Mich1 & Chr(CLng("&H" & Mid(Michaine, j, 2)))
         Next
-        Dim Mich_4 As String = Mich1
+        Dim numero_compte As String = Mich1
 
         Michaine = System.BitConverter.ToString(br.ReadBytes(4))
         Michaine = Replace(Michaine, "-", "")
@@ -44,19 +44,17 @@ Partial Public Class ExportPRIREMEX
         Michaine = System.BitConverter.ToString(LireOctets(br, part_length))
         Michaine = Replace(Michaine, "-", "")
         Mich1 = hex2xor(Michaine)
-        Dim Mich_3 As String = Mich1
-        Dim Mich_31 As String
-        Mich_31 = Replace(Mich_3, "'", "''")
+        Dim libelle As String = Replace(Mich1, "'", "''")
 
 
         Michaine = System.BitConverter.ToString(br.ReadBytes(4))
         Michaine = Replace(Michaine, "-", "")
 
-        Dim MichaineTotal As Integer = CLng("&H" & Michaine)
+        Dim nbVal As Integer = CLng("&H" & Michaine)
 
         ' With a count of zero, one row is still written so the field is kept. At this point
         ' VALEUR_CHAMP takes Mich1, which holds the decoded text without the doubled quotes.
-        If MichaineTotal = 0 Then
+        If nbVal = 0 Then
             'on créer un enregistrement
             Dim dr As DataRow
 
@@ -65,9 +63,9 @@ Partial Public Class ExportPRIREMEX
             dr = dsPriremex.Tables("T0000001B").NewRow()
             dr("Numero_section") = numero_section
             dr("Type_section") = type_section
-            dr("Nom_champ") = Mich_31 & ";" & Mich_4
+            dr("Nom_champ") = libelle & ";" & numero_compte
             dr("VALEUR_CHAMP") = Mich1
-            dr("Ref_Sous_Section") = Mich
+            dr("Ref_Sous_Section") = ref_sous_section
             dsPriremex.Tables("T0000001B").Rows.Add(dr)
 
 
@@ -75,7 +73,7 @@ Partial Public Class ExportPRIREMEX
 
         ' Each value is one 4-byte word stored as 8 hex digits. The position test stops adding
         ' rows once the file ends, even if the count says more.
-        While MichaineTotal > 0 AndAlso br.BaseStream.Position < br.BaseStream.Length
+        While nbVal > 0 AndAlso br.BaseStream.Position < br.BaseStream.Length
             Michaine = System.BitConverter.ToString(br.ReadBytes(4))
             Michaine = Replace(Michaine, "-", "")
             Mich1 = Michaine
@@ -85,11 +83,11 @@ Partial Public Class ExportPRIREMEX
             dr = dsPriremex.Tables("T0000001B").NewRow()
             dr("Numero_section") = numero_section
             dr("Type_section") = type_section
-            dr("Nom_champ") = Mich_31 & ";" & Mich_4
+            dr("Nom_champ") = libelle & ";" & numero_compte
             dr("VALEUR_CHAMP") = Mich1
-            dr("Ref_Sous_Section") = Mich
+            dr("Ref_Sous_Section") = ref_sous_section
             dsPriremex.Tables("T0000001B").Rows.Add(dr)
-            MichaineTotal = MichaineTotal - 1
+            nbVal = nbVal - 1
         End While
 
         ' These fixed-size reads only move the reader. Their order and sizes must match the record
@@ -99,12 +97,10 @@ Partial Public Class ExportPRIREMEX
         Michaine = System.BitConverter.ToString(br.ReadBytes(8))
         Michaine = Replace(Michaine, "-", "")
 
-        Dim MItem As String = Michaine
 
         Michaine = System.BitConverter.ToString(br.ReadBytes(8))
         Michaine = Replace(Michaine, "-", "")
 
-        Dim MAgent As String = Michaine
 
         Michaine = System.BitConverter.ToString(br.ReadBytes(4))
         Michaine = Replace(Michaine, "-", "")
@@ -140,9 +136,6 @@ Partial Public Class ExportPRIREMEX
         Michaine = System.BitConverter.ToString(LireOctets(br, part_length))
         Michaine = Replace(Michaine, "-", "")
         Mich1 = hex2xor(Michaine)
-        Dim MSubject As String = Mich1
-        Dim MSubject2 As String
-        MSubject2 = Replace(MSubject, "'", "''")
 
         Michaine = System.BitConverter.ToString(br.ReadBytes(4))
         Michaine = Replace(Michaine, "-", "")
@@ -150,9 +143,6 @@ Partial Public Class ExportPRIREMEX
         Michaine = System.BitConverter.ToString(LireOctets(br, part_length))
         Michaine = Replace(Michaine, "-", "")
         Mich1 = hex2xor(Michaine)
-        Dim MContenu As String = Mich1
-        Dim MContenu2 As String
-        MContenu2 = Replace(MContenu, "'", "''")
 
         Michaine = System.BitConverter.ToString(br.ReadBytes(4))
         Michaine = Replace(Michaine, "-", "")
@@ -160,9 +150,6 @@ Partial Public Class ExportPRIREMEX
         Michaine = System.BitConverter.ToString(LireOctets(br, part_length))
         Michaine = Replace(Michaine, "-", "")
         Mich1 = hex2xor(Michaine)
-        Dim MInformeur As String = Mich1
-        Dim MInformeur2 As String
-        MInformeur2 = Replace(MInformeur, "'", "''")
 
 
     End Sub
@@ -178,7 +165,7 @@ Partial Public Class ExportPRIREMEX
         Michaine = Replace(Michaine, "-", "")
         Michaine = System.BitConverter.ToString(br.ReadBytes(4))
         Michaine = Replace(Michaine, "-", "")
-        Dim Mich As String = Michaine
+        Dim ref_sous_section As String = Michaine
 
         Michaine = System.BitConverter.ToString(br.ReadBytes(4))
         Michaine = Replace(Michaine, "-", "")
@@ -194,7 +181,7 @@ Partial Public Class ExportPRIREMEX
         For j As Integer = 1 To Len(Michaine) Step 2
             Mich1 = Mich1 & Chr(CLng("&H" & Mid(Michaine, j, 2)))
         Next
-        Dim Mich_4 As String = Mich1
+        Dim code_journal As String = Mich1
 
         Michaine = System.BitConverter.ToString(br.ReadBytes(4))
         Michaine = Replace(Michaine, "-", "")
@@ -202,7 +189,7 @@ Partial Public Class ExportPRIREMEX
         Michaine = System.BitConverter.ToString(LireOctets(br, part_length))
         Michaine = Replace(Michaine, "-", "")
         Mich1 = hex2xor(Michaine)
-        Dim Mich_3 As String = Mich1
+        Dim libelle As String = Mich1
 
         Michaine = System.BitConverter.ToString(br.ReadBytes(8))
         Michaine = Replace(Michaine, "-", "")
@@ -230,7 +217,7 @@ Partial Public Class ExportPRIREMEX
             Mich1 = "BQ"
         End If
 
-        Dim Mich_2 As String = Mich1
+        Dim type_journal As String = Mich1
 
         Michaine = System.BitConverter.ToString(br.ReadBytes(4))
         Michaine = Replace(Michaine, "-", "")
@@ -243,7 +230,7 @@ Partial Public Class ExportPRIREMEX
         Michaine = System.BitConverter.ToString(br.ReadBytes(1))
         Michaine = Replace(Michaine, "-", "")
 
-        Dim Mich_1 As String
+        Dim contrepartie As String
 
         ' One marker byte picks the layout of the trailing label: 0x45, 0x4E, or anything else.
         ' Each layout first reads a different number of 4-byte words.
@@ -263,9 +250,9 @@ Partial Public Class ExportPRIREMEX
                 Michaine = System.BitConverter.ToString(LireOctets(br, part_length))
                 Michaine = Replace(Michaine, "-", "")
                 Mich1 = hex2xor(Michaine)
-                Mich_1 = Mich1
+                contrepartie = Mich1
             Else
-                Mich_1 = ""
+                contrepartie = ""
             End If
 
         ElseIf Michaine = "4E" Then
@@ -279,7 +266,7 @@ Partial Public Class ExportPRIREMEX
             Michaine = System.BitConverter.ToString(br.ReadBytes(4))
             Michaine = Replace(Michaine, "-", "")
 
-            Mich_1 = ""
+            contrepartie = ""
             If Michaine <> "00000000" And Michaine <> "FFFF8000" Then
                 ' numero_section is read as hex, so "0000001F" gives 31 and only a word of 32
                 ' (0x20) triggers the rewind. Any other non-empty word is taken as a label length.
@@ -288,7 +275,7 @@ Partial Public Class ExportPRIREMEX
                     Michaine = System.BitConverter.ToString(LireOctets(br, part_length))
                     Michaine = Replace(Michaine, "-", "")
                     Mich1 = hex2xor(Michaine)
-                    Mich_1 = Mich1
+                    contrepartie = Mich1
                 Else
                     ' The word equal to section number + 1 is not treated as a length. The reader
                     ' goes back to pos, so whatever is read next starts on that same word.
@@ -306,31 +293,31 @@ Partial Public Class ExportPRIREMEX
             Michaine = Replace(Michaine, "-", "")
             Michaine = System.BitConverter.ToString(br.ReadBytes(4))
             Michaine = Replace(Michaine, "-", "")
-            Mich_1 = ""
+            contrepartie = ""
             If Michaine <> "00000000" And Michaine <> "FFFF8000" Then
                 part_length = CLng("&H" & Michaine)
                 Michaine = System.BitConverter.ToString(LireOctets(br, part_length))
                 Michaine = Replace(Michaine, "-", "")
                 Mich1 = hex2xor(Michaine)
-                Mich_1 = Mich1
+                contrepartie = Mich1
 
             End If
         End If
 
         ' The stored value joins three parts, for example "text;BQ;" when there is no trailing
         ' label. Quotes are doubled only after joining, so all three parts are escaped.
-        Mich1 = Mich_3 & ";" & Mich_2 & ";" & Mich_1
-        Dim Mich_11 As String
-        Mich_11 = Replace(Mich1, "'", "''")
+        Mich1 = libelle & ";" & type_journal & ";" & contrepartie
+        Dim valeur_champ As String
+        valeur_champ = Replace(Mich1, "'", "''")
         Dim dr As DataRow
 
         ' The T0000001C table gets exactly one row per call, whatever the marker byte was.
         dr = dsPriremex.Tables("T0000001C").NewRow()
         dr("Numero_section") = numero_section
         dr("Type_section") = type_section
-        dr("Nom_champ") = Mich_4
-        dr("VALEUR_CHAMP") = Mich_11
-        dr("Ref_Sous_Section") = Mich
+        dr("Nom_champ") = code_journal
+        dr("VALEUR_CHAMP") = valeur_champ
+        dr("Ref_Sous_Section") = ref_sous_section
         dsPriremex.Tables("T0000001C").Rows.Add(dr)
 
 
@@ -344,12 +331,12 @@ Partial Public Class ExportPRIREMEX
 
         Dim part_length As Integer = 0
         Dim Michaine As String = System.BitConverter.ToString(br.ReadBytes(4))
-        Dim MichaineTotal As Integer = 0
+        Dim nbVal As Integer = 0
 
         Michaine = Replace(Michaine, "-", "")
         Michaine = System.BitConverter.ToString(br.ReadBytes(4))
         Michaine = Replace(Michaine, "-", "")
-        Dim Mich As String = Michaine
+        Dim ref_sous_section As String = Michaine
 
         Michaine = System.BitConverter.ToString(br.ReadBytes(4))
         Michaine = Replace(Michaine, "-", "")
@@ -371,7 +358,7 @@ Partial Public Class ExportPRIREMEX
 
         Next
 
-        Dim Mich_4 As String = Mich1
+        Dim nom_champ As String = Mich1
         Michaine = System.BitConverter.ToString(br.ReadBytes(4))
         Michaine = Replace(Michaine, "-", "")
         part_length = CLng("&H" & Michaine)
@@ -380,44 +367,44 @@ Partial Public Class ExportPRIREMEX
         Mich1 = hex2xor(Michaine)
         ' The field name joins the raw characters and the decoded text with ";", unlike the
         ' 0000001B handler, which puts the decoded part first.
-        Mich_4 = Mich_4 & ";" & Mich1
+        nom_champ = nom_champ & ";" & Mich1
 
-        Dim Mich_3 As String = ""
+        Dim valeur As String = ""
         Michaine = System.BitConverter.ToString(br.ReadBytes(4))
         Michaine = Replace(Michaine, "-", "")
-        MichaineTotal = CLng("&H" & Michaine)
+        nbVal = CLng("&H" & Michaine)
 
-        If MichaineTotal = 0 Then
+        If nbVal = 0 Then
             'on créer un enregistrement
             Dim dr As DataRow
 
             dr = dsPriremex.Tables("T0000001D").NewRow()
             dr("Numero_section") = numero_section
             dr("Type_section") = type_section
-            dr("Nom_champ") = Mich_4
+            dr("Nom_champ") = nom_champ
             ' A zero count still gives one row, with the value written as eight zeros.
             dr("VALEUR_CHAMP") = "00000000"
-            dr("Ref_Sous_Section") = Mich
+            dr("Ref_Sous_Section") = ref_sous_section
             dsPriremex.Tables("T0000001D").Rows.Add(dr)
         End If
 
-        While MichaineTotal > 0 AndAlso br.BaseStream.Position < br.BaseStream.Length
+        While nbVal > 0 AndAlso br.BaseStream.Position < br.BaseStream.Length
             Michaine = System.BitConverter.ToString(br.ReadBytes(4))
             Michaine = Replace(Michaine, "-", "")
-            Mich_3 = Michaine
+            valeur = Michaine
 
             Dim dr As DataRow
 
             dr = dsPriremex.Tables("T0000001D").NewRow()
             dr("Numero_section") = numero_section
             dr("Type_section") = type_section
-            dr("Nom_champ") = Mich_4
-            dr("VALEUR_CHAMP") = Mich_3
-            dr("Ref_Sous_Section") = Mich
+            dr("Nom_champ") = nom_champ
+            dr("VALEUR_CHAMP") = valeur
+            dr("Ref_Sous_Section") = ref_sous_section
             dsPriremex.Tables("T0000001D").Rows.Add(dr)
 
 
-            MichaineTotal = MichaineTotal - 1
+            nbVal = nbVal - 1
         End While
 
 
