@@ -15,9 +15,8 @@ Partial Public Class ExportPRIREMEX
         Dim longueur_lue As Long
         Dim champs As String
         Dim champs_enrg As String
-        Dim champs_enrg_2 As String
 
-        Dim str_num, str_num_2, str_date_ecriture As String
+        Dim str_num, section_precedente As String
         Dim CR As DataTable
         Dim ligcr As DataRow
         Dim T_collectif As New ArrayList
@@ -273,9 +272,7 @@ Partial Public Class ExportPRIREMEX
 
                 Struct = BitConverter.ToString(br_compt.ReadBytes(4))
                 Struct = Replace(Struct, "-", "")
-                str_num_2 = str_num
                 str_num = Struct
-                champs_enrg_2 = champs_enrg
 
                 Struct = BitConverter.ToString(br_compt.ReadBytes(4))
                 Struct = Replace(Struct, "-", "")
@@ -399,8 +396,8 @@ Partial Public Class ExportPRIREMEX
         For j = 0 To nbr_ligne
             ' Only the first row of each run of equal Numero_section is copied. This relies on the
             ' rows of one section being consecutive in the table.
-            If DR(j)(0) <> str_date_ecriture Then
-                str_date_ecriture = DR(j)(0)
+            If DR(j)(0) <> section_precedente Then
+                section_precedente = DR(j)(0)
                 ligcr = dsPriremex.Tables("T0000001A_1").NewRow()
                 ligcr("Numero_section") = DR(j)(0)
                 ligcr("Type_section") = DR(j)(1)
@@ -412,13 +409,13 @@ Partial Public Class ExportPRIREMEX
         Next
         ' Reset here so the first 0000001B section is not skipped when its number equals the last
         ' 0000001A number.
-        str_date_ecriture = ""
+        section_precedente = ""
         T = dsPriremex.Tables!T0000001B
         DR = T.Select()
         nbr_ligne = DR.GetUpperBound(0)
         For j = 0 To nbr_ligne
-            If DR(j)(0) <> str_date_ecriture Then
-                str_date_ecriture = DR(j)(0)
+            If DR(j)(0) <> section_precedente Then
+                section_precedente = DR(j)(0)
                 ' Collective accounts go into the same T0000001A_1 table, and Type_section tells
                 ' them apart further down.
                 ligcr = dsPriremex.Tables("T0000001A_1").NewRow()
