@@ -4,14 +4,14 @@ Partial Public Class ExportPRIREMEX
 
     Public Shared Function Export_Associe(ByVal fichier As String) As ArrayList
         Dim valeur As String
-        Dim reponse, nom_section, type_section, ancienne_section As String
+        Dim reponse, numero_section, type_section As String
         Dim tailleRef As Integer = 0
         Dim valeur1 As String
         Dim tableEx As DataTable
         Dim data_row As DataRow
         Dim ligne_associes() As DataRow
         Dim nom_fichier As String
-        Dim fs_Relais As FileStream
+        Dim fs_associes As FileStream
         Dim br As BinaryReader
         Dim lNum As Long
         Dim associe_liste As New ArrayList
@@ -79,10 +79,10 @@ Partial Public Class ExportPRIREMEX
         Dim tailleSplitFichier As Integer = resultSplit.Length
         nom_fichier = CStr(resultSplit(tailleSplitFichier - 1))
         Rem Récupérer le fichier contenant la base de données
-        fs_Relais = File.Open(fichier, FileMode.Open, FileAccess.Read)
+        fs_associes = File.Open(fichier, FileMode.Open, FileAccess.Read)
         Try
-            fs_Relais.Seek(0, SeekOrigin.Begin)
-            br = New BinaryReader(fs_Relais)
+            fs_associes.Seek(0, SeekOrigin.Begin)
+            br = New BinaryReader(fs_associes)
 
             'lire les trois premieres 3 octets 233320 + nb total + violet 33 00 00 00
             reponse = BitConverter.ToString(br.ReadBytes(3))
@@ -127,45 +127,43 @@ recommencez:
             ' first; the second one picks the handler. An id not listed here returns Nothing from the
             ' whole function, dropping everything parsed so far. A known id jumps back to recommencez
             ' so the end-of-file test runs again.
-            While fs_Relais.Position < fs_Relais.Length
+            While fs_associes.Position < fs_associes.Length
+                reponse = BitConverter.ToString(br.ReadBytes(4))
+                reponse = Replace(reponse, "-", "")
+                numero_section = reponse
+
                 reponse = BitConverter.ToString(br.ReadBytes(4))
                 reponse = Replace(reponse, "-", "")
                 type_section = reponse
-                ancienne_section = nom_section
-
-                reponse = BitConverter.ToString(br.ReadBytes(4))
-                reponse = Replace(reponse, "-", "")
-                nom_section = reponse
-                Select Case nom_section
+                Select Case type_section
                     Case "00000019"
-                        ' The first header value is passed into the handler's numero_section
-                        ' parameter, so it is what lands in Numero_section and what Ref_Sous_Section
-                        ' references are later matched against.
-                        traitement_A00000019(br, type_section, nom_section)
+                        ' The section number is what lands in Numero_section and what
+                        ' Ref_Sous_Section references are later matched against.
+                        traitement_A00000019(br, numero_section, type_section)
                         GoTo recommencez
                     Case "0000002A"
-                        traitement_A0000002A(br, type_section, nom_section)
+                        traitement_A0000002A(br, numero_section, type_section)
                         GoTo recommencez
                     Case "00000002"
 
-                        traitement_A00000002(br, type_section, nom_section)
+                        traitement_A00000002(br, numero_section, type_section)
                         GoTo recommencez
                     Case "00000001"
-                        traitement_A00000001(br, type_section, nom_section)
+                        traitement_A00000001(br, numero_section, type_section)
                         GoTo recommencez
                     Case "0000001A"
-                        traitement_A0000001A(br, type_section, nom_section)
+                        traitement_A0000001A(br, numero_section, type_section)
                         GoTo recommencez
 
                     Case "00000028"
-                        traitement_A00000028(br, type_section, nom_section)
+                        traitement_A00000028(br, numero_section, type_section)
                         GoTo recommencez
                     Case Else
                         Exit Function
                 End Select
             End While
         Finally
-            fs_Relais.Close()
+            fs_associes.Close()
         End Try
 
 
@@ -338,33 +336,33 @@ recommencez:
 
             dsPriremex.Tables("ASSOCIES").Rows.Add(data_row)
 
-            Dim asockk As New Champs_associes
-            asockk.NumeroDossier = CStr(data_row("NumeroDossier"))
-            asockk.adNaiss = CStr(data_row("adNaiss"))
-            asockk.Adresse1 = CStr(data_row("Adresse1"))
-            asockk.Adresse2 = CStr(data_row("Adresse2"))
-            asockk.Adresse3 = CStr(data_row("Adresse3"))
-            asockk.Code = CStr(data_row("Code"))
-            asockk.CodePostal = CStr(data_row("CodePostal"))
-            asockk.dateNaiss = CStr(data_row("dateNaiss"))
-            asockk.depNaiss = CStr(data_row("depNaiss"))
-            asockk.TypeAss = CStr(data_row("TypeAss"))
-            asockk.Mr = CStr(data_row("Mr"))
-            asockk.nbTitres = CStr(data_row("nbTitres"))
-            asockk.nomP = CStr(data_row("nomP"))
-            asockk.prenomP = CStr(data_row("prenomP"))
-            asockk.formJUR = CStr(data_row("formJUR"))
-            asockk.PCTitres = CStr(data_row("PCTitres"))
-            asockk.Ville = CStr(data_row("Ville"))
-            asockk.Pays = CStr(data_row("PAYS"))
-            asockk.nom = CStr(data_row("nom"))
-            asockk.typeTitreAss = CStr(data_row("typeTitreAss"))
-            asockk.nomJFille = CStr(data_row("nomJFille"))
-            asockk.associeId = CStr(data_row("associeId"))
-            asockk.nbDroitsVote = CStr(data_row("nbDroitsVote"))
-            asockk.typeTitres = CStr(data_row("typeTitres"))
-            asockk.PProp = CStr(data_row("PProp"))
-            associe_liste.Add(asockk)
+            Dim associe As New Champs_associes
+            associe.NumeroDossier = CStr(data_row("NumeroDossier"))
+            associe.adNaiss = CStr(data_row("adNaiss"))
+            associe.Adresse1 = CStr(data_row("Adresse1"))
+            associe.Adresse2 = CStr(data_row("Adresse2"))
+            associe.Adresse3 = CStr(data_row("Adresse3"))
+            associe.Code = CStr(data_row("Code"))
+            associe.CodePostal = CStr(data_row("CodePostal"))
+            associe.dateNaiss = CStr(data_row("dateNaiss"))
+            associe.depNaiss = CStr(data_row("depNaiss"))
+            associe.TypeAss = CStr(data_row("TypeAss"))
+            associe.Mr = CStr(data_row("Mr"))
+            associe.nbTitres = CStr(data_row("nbTitres"))
+            associe.nomP = CStr(data_row("nomP"))
+            associe.prenomP = CStr(data_row("prenomP"))
+            associe.formJUR = CStr(data_row("formJUR"))
+            associe.PCTitres = CStr(data_row("PCTitres"))
+            associe.Ville = CStr(data_row("Ville"))
+            associe.Pays = CStr(data_row("PAYS"))
+            associe.nom = CStr(data_row("nom"))
+            associe.typeTitreAss = CStr(data_row("typeTitreAss"))
+            associe.nomJFille = CStr(data_row("nomJFille"))
+            associe.associeId = CStr(data_row("associeId"))
+            associe.nbDroitsVote = CStr(data_row("nbDroitsVote"))
+            associe.typeTitres = CStr(data_row("typeTitres"))
+            associe.PProp = CStr(data_row("PProp"))
+            associe_liste.Add(associe)
         Next
 
 
