@@ -9,10 +9,9 @@ Partial Public Class ExportPRIREMEX
     ''' unknown, the return value is Nothing.
     ''' </summary>
     Public Shared Function Analyse_IMMOS(ByVal fichier As String) As ArrayList
-        Dim idcompte As String
+        Dim type_section As String
         Dim taille As Integer = 0
         Dim clé As String
-        Dim ancienid As String
         Dim id As String
         Dim Block1 As String
         Dim DR As DataRow
@@ -202,44 +201,43 @@ Partial Public Class ExportPRIREMEX
                 Block1 = System.BitConverter.ToString(BR.ReadBytes(4))
                 Block1 = Replace(Block1, "-", "")
                 id = Block1
-                ancienid = idcompte
 
                 Block1 = System.BitConverter.ToString(BR.ReadBytes(4))
                 Block1 = Replace(Block1, "-", "")
-                idcompte = Block1
+                type_section = Block1
 
-                Select Case idcompte
+                Select Case type_section
 
                     Case "00000010"
-                        SkipHeaderSection(BR, id, idcompte)
+                        SkipHeaderSection(BR, id, type_section)
                     Case "00000005"
-                        traitement_I00000005(BR, id, idcompte)
+                        traitement_I00000005(BR, id, type_section)
                     Case "00000003"
-                        traitement_I00000003(BR, id, idcompte)
+                        traitement_I00000003(BR, id, type_section)
                     Case "00000012"
-                        traitement_I00000012(BR, id, idcompte)
+                        traitement_I00000012(BR, id, type_section)
                     Case "00000004"
-                        traitement_I00000004(BR, id, idcompte)
+                        traitement_I00000004(BR, id, type_section)
                     Case "00000008"
-                        traitement_I00000008(BR, id, idcompte)
+                        traitement_I00000008(BR, id, type_section)
                     Case "00000002"
-                        traitement_I00000002(BR, id, idcompte)
+                        traitement_I00000002(BR, id, type_section)
                     Case "0000000D"
-                        traitement_I0000000D(BR, id, idcompte)
+                        traitement_I0000000D(BR, id, type_section)
                     Case "00000011"
-                        ImportFieldValues(BR, id, idcompte)
+                        ImportFieldValues(BR, id, type_section)
                     Case "0000000A"
-                        traitement_I0000000A(BR, id, idcompte)
+                        traitement_I0000000A(BR, id, type_section)
                     Case "0000000C"
-                        traitement_I0000000C(BR, id, idcompte)
+                        traitement_I0000000C(BR, id, type_section)
                     Case "0000000F"
-                        traitement_I0000000F(BR, id, idcompte)
+                        traitement_I0000000F(BR, id, type_section)
                     Case "0000000E"
-                        traitement_I0000000E(BR, id, idcompte)
+                        traitement_I0000000E(BR, id, type_section)
                     Case "00000001"
-                        SkipFixedSection(BR, id, idcompte)
+                        SkipFixedSection(BR, id, type_section)
                     Case "00000009"
-                        traitement_I00000009(BR, id, idcompte)
+                        traitement_I00000009(BR, id, type_section)
 
                     ' An unknown type code ends the function at once with the default return value
                     ' Nothing, and no result tables are built. A header cut short at end of file gives
