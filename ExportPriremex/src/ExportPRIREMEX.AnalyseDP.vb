@@ -12,20 +12,20 @@ Partial Public Class ExportPRIREMEX
         Dim Tailles As Integer = 0
         Dim Nom_champ As String
 
-        Dim aga As Integer = 0
-        Dim tdossiers As Integer = 0
+        Dim nb_champs As Integer = 0
+        Dim nb_entrees As Integer = 0
 
-        Dim StrPlace As String
+        Dim code_objet As String
         Dim mdur As String
         ' This is the only object returned. Members whose names never appear in the record
         ' keep their default values.
-        Dim champs_sgafvalue As New Champs_DP
+        Dim champs_dp As New Champs_DP
         Dim Dte As Double
-        Dim NomPrenomDG As String = ""
+        Dim cle_entree As String = ""
         ' The record must begin with this six-character signature. Otherwise the result is
         ' flagged at once and no field is read.
         If Mid(str, Place, 6) <> "233320" Then
-            champs_sgafvalue.CodeQuadra = "ERREUR"
+            champs_dp.CodeQuadra = "ERREUR"
             GoTo fin
         End If
         Place = Place + 6
@@ -42,7 +42,7 @@ Partial Public Class ExportPRIREMEX
         If Mid(str, Place, 8) <> "000000C1" Then
             ' Without this marker the layout that follows cannot be located, so the result is
             ' flagged and returned empty.
-            champs_sgafvalue.CodeQuadra = "ERREUR"
+            champs_dp.CodeQuadra = "ERREUR"
             GoTo fin
         End If
         ' After the marker come three fixed 8-character words (index, form id, id), which are
@@ -77,7 +77,7 @@ Partial Public Class ExportPRIREMEX
             ' If the pattern is not found, the count of fields cannot be located, so the
             ' record is flagged before any field is filled.
             If Place = -1 Then
-                champs_sgafvalue.CodeQuadra = "ERREUR"
+                champs_dp.CodeQuadra = "ERREUR"
                 GoTo fin
             End If
             ' A hit whose eight preceding characters are "0000000E" is the wrong occurrence,
@@ -96,12 +96,12 @@ Partial Public Class ExportPRIREMEX
         ' count of fields.
         Place = Place + 16
         ' This is a count of fields, so it is not doubled as the lengths are.
-        aga = CInt(CLng("&H" & CStr((Mid(str, Place, 8)))))
+        nb_champs = CInt(CLng("&H" & CStr((Mid(str, Place, 8)))))
         Place = Place + 8
 
         ' There is one pass per field, and every branch below must leave Place on the next
         ' field's length word.
-        While aga > 0
+        While nb_champs > 0
             ' A field whose value is not read below has none, not the previous field's value.
             mdur = Nothing
             Tailles = CInt(CLng("&H" & CStr((Mid(str, Place, 8)))) * 2)
@@ -133,15 +133,15 @@ Partial Public Class ExportPRIREMEX
                     Select Case (Mid(str, Place, 8))
                         Case "00000000"
                             Place = Place + 8
-                            StrPlace = Mid(str, Place, 8)
+                            code_objet = Mid(str, Place, 8)
                             ' Only Place moves past the reference. The referenced object is
-                            ' read through strok, so the main cursor never jumps into it and
+                            ' read through position_objet, so the main cursor never jumps into it and
                             ' the field loop continues right after the reference.
                             Place = Place + 8
-                            Dim strok As Integer
+                            Dim position_objet As Integer
                             ' An all-zero code means no object is referenced, so nothing is
                             ' looked up.
-                            If StrPlace <> "00000000" Then
+                            If code_objet <> "00000000" Then
                                 'Place de la premiére occurence du code objet (si exist)
                                 If Place < str.Length Then
                                     ' Object codes are looked up as the code followed by
@@ -149,88 +149,88 @@ Partial Public Class ExportPRIREMEX
                                     ' from the start. String.IndexOf throws when the start
                                     ' index passes the string's length, and the Place <
                                     ' str.Length test avoids that.
-                                    strok = str.IndexOf(StrPlace & "0000000E", Place)
+                                    position_objet = str.IndexOf(code_objet & "0000000E", Place)
                                 Else
-                                    strok = -1
+                                    position_objet = -1
                                 End If
                                 ' Place de la 1ére occurence de l'enregistrement à partir du début (si exist)
-                                If strok = -1 Then
+                                If position_objet = -1 Then
                                     'On cherche à partir du début de la feuille (si Place = "")
-                                    strok = str.IndexOf(StrPlace & "0000000E", 1)
+                                    position_objet = str.IndexOf(code_objet & "0000000E", 1)
                                 End If
                                 'Place du Nombre de méthodes 
-                                strok += 1
+                                position_objet += 1
                                 'Place du Nombre de méthodes 
-                                strok += 16
+                                position_objet += 16
                                 ' IndexOf returns -1 when the code is found nowhere, and -1 +
                                 ' 1 + 16 = 16. So 16 means "no such object" and nothing is
                                 ' read from it.
-                                If strok = 16 Then
+                                If position_objet = 16 Then
                                     Exit Select
                                 Else
-                                    Select Case (Mid(str, strok, 8))
+                                    Select Case (Mid(str, position_objet, 8))
                                         Case "00000003"
-                                            strok = strok + 8
+                                            position_objet = position_objet + 8
                                             ' This is the number of entries in the referenced
                                             ' object. A count of zero reads nothing.
-                                            tdossiers = CInt(CLng("&H" & CStr((Mid(str, strok, 8)))))
-                                            strok = strok + 8
-                                            While tdossiers > 0
+                                            nb_entrees = CInt(CLng("&H" & CStr((Mid(str, position_objet, 8)))))
+                                            position_objet = position_objet + 8
+                                            While nb_entrees > 0
 
                                                 ' Each entry starts with an 8-character key. The key
                                                 ' and mdur are overwritten on every pass, so after
                                                 ' the loop mdur holds only the last entry's value.
-                                                NomPrenomDG = Mid(str, strok, 8)
-                                                strok = strok + 8
-                                                Select Case Mid(str, strok, 8)
+                                                cle_entree = Mid(str, position_objet, 8)
+                                                position_objet = position_objet + 8
+                                                Select Case Mid(str, position_objet, 8)
 
                                                     ' These two 8-character markers are kept as plain
                                                     ' text, not decoded. The date cases below later turn
                                                     ' "FFFF8000" into "0".
                                                     Case "00000000"
                                                         mdur = "00000000"
-                                                        strok = strok + 8
+                                                        position_objet = position_objet + 8
                                                     Case "FFFF8000"
                                                         mdur = "FFFF8000"
-                                                        strok = strok + 8
+                                                        position_objet = position_objet + 8
                                                     Case Else
                                                         ' Any other value here is a byte length, doubled to
                                                         ' count hex characters, followed by that many
                                                         ' characters passed to Hex2Xor.
-                                                        Tailles = CInt(CLng("&H" & CStr((Mid(str, strok, 8)))) * 2)
-                                                        strok = strok + 8
-                                                        mdur = Hex2Xor(Mid(str, strok, Tailles))
-                                                        strok += Tailles
+                                                        Tailles = CInt(CLng("&H" & CStr((Mid(str, position_objet, 8)))) * 2)
+                                                        position_objet = position_objet + 8
+                                                        mdur = Hex2Xor(Mid(str, position_objet, Tailles))
+                                                        position_objet += Tailles
                                                 End Select
-                                                tdossiers -= 1
+                                                nb_entrees -= 1
                                             End While
 
 
                                         ' In this layout the count is followed by 16
                                         ' characters that are skipped before the first value.
                                         Case "00000001"
-                                            strok = strok + 8
-                                            tdossiers = CInt(CLng("&H" & CStr((Mid(str, strok, 8)))))
+                                            position_objet = position_objet + 8
+                                            nb_entrees = CInt(CLng("&H" & CStr((Mid(str, position_objet, 8)))))
                                             ' The 24 characters are the count itself plus 16
                                             ' more. The loop then runs count - 1 times, each
                                             ' pass moving 16 and reading the second 8. With a
                                             ' count of 3, two values are read and the last one
                                             ' is kept.
-                                            strok = strok + 24
-                                            While tdossiers > 1
-                                                strok = strok + 8
+                                            position_objet = position_objet + 24
+                                            While nb_entrees > 1
+                                                position_objet = position_objet + 8
 
-                                                If Mid(str, strok, 8) = "FFFF8000" Then
+                                                If Mid(str, position_objet, 8) = "FFFF8000" Then
                                                     mdur = "FFFF8000"
 
                                                 Else
                                                     ' The hex value is stored as decimal text, for
                                                     ' example "00000010" becomes "16". The date cases
                                                     ' that use CDbl expect it in that form.
-                                                    mdur = CLng("&H" & CStr((Mid(str, strok, 8)))).ToString
+                                                    mdur = CLng("&H" & CStr((Mid(str, position_objet, 8)))).ToString
                                                 End If
-                                                tdossiers = tdossiers - 1
-                                                strok = strok + 8
+                                                nb_entrees = nb_entrees - 1
+                                                position_objet = position_objet + 8
                                             End While
 
                                         ' Each entry here is an 8-character key followed by an
@@ -238,54 +238,54 @@ Partial Public Class ExportPRIREMEX
                                         ' "00000004" layout.
                                         Case "00000006"
 
-                                            strok = strok + 8
+                                            position_objet = position_objet + 8
 
-                                            tdossiers = CInt(CLng("&H" & CStr((Mid(str, strok, 8)))))
-                                            strok = strok + 8
-                                            While tdossiers > 0
+                                            nb_entrees = CInt(CLng("&H" & CStr((Mid(str, position_objet, 8)))))
+                                            position_objet = position_objet + 8
+                                            While nb_entrees > 0
 
-                                                NomPrenomDG = Mid(str, strok, 8)
-                                                strok = strok + 8
-                                                If Mid(str, strok, 8) = "FFFF8000" Then
+                                                cle_entree = Mid(str, position_objet, 8)
+                                                position_objet = position_objet + 8
+                                                If Mid(str, position_objet, 8) = "FFFF8000" Then
                                                     mdur = "FFFF8000"
                                                 Else
-                                                    mdur = CLng("&H" & CStr((Mid(str, strok, 8)))).ToString
+                                                    mdur = CLng("&H" & CStr((Mid(str, position_objet, 8)))).ToString
                                                 End If
-                                                tdossiers = tdossiers - 1
-                                                strok = strok + 8
+                                                nb_entrees = nb_entrees - 1
+                                                position_objet = position_objet + 8
                                             End While
                                         Case "00000004"
-                                            strok = strok + 8
-                                            tdossiers = CInt(CLng("&H" & CStr((Mid(str, strok, 8)))))
-                                            strok = strok + 8
-                                            While tdossiers > 0
-                                                NomPrenomDG = Mid(str, strok, 8)
-                                                strok = strok + 8
-                                                If Mid(str, strok, 8) = "FFFF8000" Then
+                                            position_objet = position_objet + 8
+                                            nb_entrees = CInt(CLng("&H" & CStr((Mid(str, position_objet, 8)))))
+                                            position_objet = position_objet + 8
+                                            While nb_entrees > 0
+                                                cle_entree = Mid(str, position_objet, 8)
+                                                position_objet = position_objet + 8
+                                                If Mid(str, position_objet, 8) = "FFFF8000" Then
                                                     mdur = "FFFF8000"
                                                 Else
-                                                    mdur = CLng("&H" & CStr((Mid(str, strok, 8)))).ToString
+                                                    mdur = CLng("&H" & CStr((Mid(str, position_objet, 8)))).ToString
                                                 End If
-                                                tdossiers = tdossiers - 1
-                                                strok = strok + 8
+                                                nb_entrees = nb_entrees - 1
+                                                position_objet = position_objet + 8
                                             End While
                                         ' Entries here are 24 characters long: an 8-character
                                         ' key and a 16-character value.
                                         Case "00000005"
-                                            strok = strok + 8
-                                            tdossiers = CInt(CLng("&H" & CStr((Mid(str, strok, 8)))))
+                                            position_objet = position_objet + 8
+                                            nb_entrees = CInt(CLng("&H" & CStr((Mid(str, position_objet, 8)))))
 
-                                            strok = strok + 8
-                                            While tdossiers > 0
+                                            position_objet = position_objet + 8
+                                            While nb_entrees > 0
 
-                                                NomPrenomDG = Mid(str, strok, 8)
-                                                strok = strok + 8
+                                                cle_entree = Mid(str, position_objet, 8)
+                                                position_objet = position_objet + 8
                                                 ' Here each value is 16 raw characters and is not
                                                 ' converted, unlike the 8-character values in the
                                                 ' branches above.
-                                                mdur = Mid(str, strok, 16)
-                                                tdossiers = tdossiers - 1
-                                                strok += 16
+                                                mdur = Mid(str, position_objet, 16)
+                                                nb_entrees = nb_entrees - 1
+                                                position_objet += 16
                                             End While
                                         Case Else
                                             ' The text records the field name, the unknown tag
@@ -293,7 +293,7 @@ Partial Public Class ExportPRIREMEX
                                             ' matches no Case in the field Select below, so this
                                             ' field is not stored. The record as a whole is not
                                             ' flagged.
-                                            mdur = Nom_champ & vbTab & Mid(str, strok, 8) & "-0000000X" & vbTab & StrPlace
+                                            mdur = Nom_champ & vbTab & Mid(str, position_objet, 8) & "-0000000X" & vbTab & code_objet
                                             Nom_champ = "ERREUR"
                                     End Select
                                 End If
@@ -322,165 +322,165 @@ Partial Public Class ExportPRIREMEX
                     ' runs.
                     mdur = Replace(mdur, " ", "")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.Numadhesaga = mdur
+                    champs_dp.Numadhesaga = mdur
                 Case "NomAGA"
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.Nomaga = (mdur)
+                    champs_dp.Nomaga = (mdur)
                 Case "AdresAGA1"
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.Adresaga1 = (mdur)
+                    champs_dp.Adresaga1 = (mdur)
                 Case "AdresAGA2"
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.Adresaga2 = (mdur)
+                    champs_dp.Adresaga2 = (mdur)
                 Case "CPAGA"
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.cpaga = (mdur)
+                    champs_dp.cpaga = (mdur)
                 Case "VilleAGA"
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.villeaga = (mdur)
+                    champs_dp.villeaga = (mdur)
                 Case "elaga"
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.elaga = (mdur)
+                    champs_dp.elaga = (mdur)
                 Case "FaxAGA"
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.faxaga = (mdur)
+                    champs_dp.faxaga = (mdur)
                 Case "NumAgremAGA"
                     mdur = Replace(mdur, "'", "''")
                     mdur = Replace(mdur, " ", "")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.numagremaga = (mdur)
+                    champs_dp.numagremaga = (mdur)
                 Case "siretAGA"
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.siretaga = (mdur)
+                    champs_dp.siretaga = (mdur)
                 Case "AdhesAGA"
                     ' CDbl needs decimal text, as produced by the reference branches. The
                     ' "FFFF8000" marker is turned into 0 first so the conversion does not
                     ' fail.
                     mdur = Replace(mdur, "FFFF8000", "0")
                     Dte = CDbl(mdur)
-                    champs_sgafvalue.adhesaga = date_priremex(Dte)
+                    champs_dp.adhesaga = date_priremex(Dte)
                 Case "nomDossier"
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.nomDossier = (mdur)
+                    champs_dp.nomDossier = (mdur)
                 Case "Activite"
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.Activite = (mdur)
+                    champs_dp.Activite = (mdur)
                 Case "Adr1Greffe"
                     ' Carriage returns in address text are turned into tabs. Other line-break
                     ' characters are left as they are.
                     mdur = Replace(mdur, vbCr, vbTab)
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.Adr1Greffe = (mdur)
+                    champs_dp.Adr1Greffe = (mdur)
                 Case "Adr2Greffe"
                     mdur = Replace(mdur, vbCr, vbTab)
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.Adr2Greffe = (mdur)
+                    champs_dp.Adr2Greffe = (mdur)
                 Case "AdrCaisCadres"
                     mdur = Replace(mdur, vbCr, vbTab)
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.AdrCaisCadres = (mdur)
+                    champs_dp.AdrCaisCadres = (mdur)
                 Case "AdrCaisRetCompNonC"
                     mdur = Replace(mdur, vbCr, vbTab)
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.AdrCaisRetCompNonC = (mdur)
+                    champs_dp.AdrCaisRetCompNonC = (mdur)
                 Case "AdrCdi1"
                     mdur = Replace(mdur, vbCr, vbTab)
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.AdrCdi1 = (mdur)
+                    champs_dp.AdrCdi1 = (mdur)
                 Case "AdrCdi2"
                     mdur = Replace(mdur, vbCr, vbTab)
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.AdrCdi2 = (mdur)
+                    champs_dp.AdrCdi2 = (mdur)
                 Case "Adresse1"
                     mdur = Replace(mdur, vbCr, vbTab)
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.Adresse1 = (mdur)
+                    champs_dp.Adresse1 = (mdur)
                 Case "Adresse2"
                     mdur = Replace(mdur, vbCr, vbTab)
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.Adresse2 = (mdur)
+                    champs_dp.Adresse2 = (mdur)
                 Case "Adresse3"
                     mdur = Replace(mdur, vbCr, vbTab)
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.Adresse3 = (mdur)
+                    champs_dp.Adresse3 = (mdur)
                 Case "AdresseAssedic"
                     mdur = Replace(mdur, vbCr, vbTab)
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.AdresseAssedic = (mdur)
+                    champs_dp.AdresseAssedic = (mdur)
                 Case "AdresseSiegeSocial"
                     mdur = Replace(mdur, vbCr, vbTab)
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.AdresseSiegeSocial = (mdur)
+                    champs_dp.AdresseSiegeSocial = (mdur)
                 Case "AdresseUrssaf"
                     mdur = Replace(mdur, vbCr, vbTab)
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.AdresseUrssaf = (mdur)
+                    champs_dp.AdresseUrssaf = (mdur)
                 Case "adressPrincipalEtablisst"
                     mdur = Replace(mdur, vbCr, vbTab)
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.adressPrincipalEtablisst = (mdur)
+                    champs_dp.adressPrincipalEtablisst = (mdur)
                 Case "AdrPrevCadres"
                     mdur = Replace(mdur, vbCr, vbTab)
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.AdrPrevCadres = (mdur)
+                    champs_dp.AdrPrevCadres = (mdur)
                 Case "AdrRec1"
                     mdur = Replace(mdur, vbCr, vbTab)
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.AdrRec1 = (mdur)
+                    champs_dp.AdrRec1 = (mdur)
                 Case "AdrRec2"
                     mdur = Replace(mdur, vbCr, vbTab)
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.AdrRec2 = (mdur)
+                    champs_dp.AdrRec2 = (mdur)
                 Case "Ape"
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.Ape = (mdur)
+                    champs_dp.Ape = (mdur)
                 Case "Assedic"
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.Assedic = (mdur)
+                    champs_dp.Assedic = (mdur)
                 Case "AssedicCh"
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.AssedicCh = (mdur)
+                    champs_dp.AssedicCh = (mdur)
                 Case "BaseTVA"
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.BaseTVA = (mdur)
+                    champs_dp.BaseTVA = (mdur)
                 Case "bureaudistribCP"
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.bureaudistribCP = (mdur)
+                    champs_dp.bureaudistribCP = (mdur)
                 Case "bureaudistribVille"
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.bureaudistribVille = (mdur)
+                    champs_dp.bureaudistribVille = (mdur)
                 Case "capital"
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
@@ -490,69 +490,69 @@ Partial Public Class ExportPRIREMEX
                     ' 6.55957 is the fixed number of francs per euro. For example, 100000
                     ' becomes Math.Round(100000 / 6.55957, 2) = 15244.9. CDbl and ToString
                     ' both follow the current culture's decimal separator.
-                    champs_sgafvalue.capital = Math.Round(CDbl(mdur) / 6.55957, 2).ToString
+                    champs_dp.capital = Math.Round(CDbl(mdur) / 6.55957, 2).ToString
 
                 Case "capitalEuros"
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
                     mdur = PriremexMontant2(mdur, param2)
                     ' This value is divided by the same franc rate as capital.
-                    champs_sgafvalue.capitalEuros = Math.Round(CDbl(mdur) / 6.55957, 2).ToString
+                    champs_dp.capitalEuros = Math.Round(CDbl(mdur) / 6.55957, 2).ToString
                 Case "CleRecette"
                     mdur = Replace(mdur, "'", "''")
                     mdur = Replace(mdur, " ", "")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.CleRecette = (mdur)
+                    champs_dp.CleRecette = (mdur)
                 Case "CodeActivite"
                     mdur = Replace(mdur, "'", "''")
                     mdur = Replace(mdur, " ", "")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.CodeActivite = (mdur)
+                    champs_dp.CodeActivite = (mdur)
                 Case "CodeComptable"
                     mdur = Replace(mdur, "'", "''")
                     mdur = Replace(mdur, " ", "")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.CodeComptable = (mdur)
+                    champs_dp.CodeComptable = (mdur)
                 Case "CodeDossier"
                     mdur = Replace(mdur, "'", "''")
                     mdur = Replace(mdur, " ", "")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.CodeDossier = (mdur)
+                    champs_dp.CodeDossier = (mdur)
                 Case "CodeInseeCommune"
                     mdur = Replace(mdur, "'", "''")
                     mdur = Replace(mdur, " ", "")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.CodeInseeCommune = (mdur)
+                    champs_dp.CodeInseeCommune = (mdur)
                 Case "CodeOptionTDS"
                     mdur = Replace(mdur, "'", "''")
                     mdur = Replace(mdur, " ", "")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.CodeOptionTDS = (mdur)
+                    champs_dp.CodeOptionTDS = (mdur)
                 Case "CodePostal"
                     mdur = Replace(mdur, "'", "''")
                     mdur = Replace(mdur, " ", "")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.CodePostal = mdur
+                    champs_dp.CodePostal = mdur
                 Case "codeRecup"
                     mdur = Replace(mdur, "'", "''")
                     mdur = Replace(mdur, " ", "")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.codeRecup = mdur
+                    champs_dp.codeRecup = mdur
                 Case "CPCdi"
                     mdur = Replace(mdur, "'", "''")
                     mdur = Replace(mdur, " ", "")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.CPCdi = mdur
+                    champs_dp.CPCdi = mdur
                 Case "CPGreffe"
                     mdur = Replace(mdur, "'", "''")
                     mdur = Replace(mdur, " ", "")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.CPGreffe = mdur
+                    champs_dp.CPGreffe = mdur
                 Case "CPRec"
                     mdur = Replace(mdur, "'", "''")
                     mdur = Replace(mdur, " ", "")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.CPRec = mdur
+                    champs_dp.CPRec = mdur
 
                 Case "dateEntreeClient"
                     mdur = Replace(mdur, "'", "''")
@@ -560,7 +560,7 @@ Partial Public Class ExportPRIREMEX
                     ' Here mdur is read as hex, the raw 8-character form from tags "00000001"
                     ' and "00000002". After the marker replacement, "0" gives 0.
                     Dte = CLng("&H" & (mdur))
-                    champs_sgafvalue.dateEntreeClient = date_priremex(Dte)
+                    champs_dp.dateEntreeClient = date_priremex(Dte)
                 Case "DateDeCreation"
                     mdur = Replace(mdur, "'", "''")
                     mdur = Replace(mdur, "FFFF8000", "0")
@@ -568,374 +568,374 @@ Partial Public Class ExportPRIREMEX
                 Case "dteCloture"
                     mdur = Replace(mdur, "FFFF8000", "0")
                     Dte = CLng("&H" & (mdur))
-                    champs_sgafvalue.dteCloture = date_priremex(Dte)
+                    champs_dp.dteCloture = date_priremex(Dte)
                 Case "Email"
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.Email = mdur
+                    champs_dp.Email = mdur
                 Case "EmpCaisCadres"
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.EmpCaisCadres = mdur
+                    champs_dp.EmpCaisCadres = mdur
                 Case "EmpCotRetCompNonC"
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.EmpCotRetCompNonC = mdur
+                    champs_dp.EmpCotRetCompNonC = mdur
                 Case "EmpMedTrav"
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.EmpMedTrav = mdur
+                    champs_dp.EmpMedTrav = mdur
                 Case "EmpPrevCadres"
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.EmpPrevCadres = mdur
+                    champs_dp.EmpPrevCadres = mdur
                 Case "expertComptableSignataireAvecNom"
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.expertComptableSignataireAvecNom = mdur
+                    champs_dp.expertComptableSignataireAvecNom = mdur
                 Case "Fax"
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.Fax = mdur
+                    champs_dp.Fax = mdur
                 Case "formeJuridique"
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.formeJuridique = mdur
+                    champs_dp.formeJuridique = mdur
                 Case "Greffe"
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.Greffe = mdur
+                    champs_dp.Greffe = mdur
 
                 Case "Insp"
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.Insp = mdur
+                    champs_dp.Insp = mdur
                 Case "MissionsEntiteDeFacturation"
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.MissionsEntiteDeFacturation = mdur
+                    champs_dp.MissionsEntiteDeFacturation = mdur
                 Case "MissionsForfait"
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.MissionsForfait = mdur
+                    champs_dp.MissionsForfait = mdur
                 Case "MissionsGroupeDeFacturation"
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.MissionsGroupeDeFacturation = mdur
+                    champs_dp.MissionsGroupeDeFacturation = mdur
                 Case "MissionsTP"
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.MissionsTP = mdur
+                    champs_dp.MissionsTP = mdur
                 Case "mm"
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
                     mdur = Replace(mdur, " ", "")
-                    champs_sgafvalue.mm = mdur
+                    champs_dp.mm = mdur
                 Case "nbTitres"
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.nbTitres = mdur
+                    champs_dp.nbTitres = mdur
                 Case "Ndoss"
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.Ndoss = mdur
+                    champs_dp.Ndoss = mdur
                 Case "nomEtablissement"
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.nomEtablissement = mdur
+                    champs_dp.nomEtablissement = mdur
                 Case "NumCDI"
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
                     mdur = Replace(mdur, " ", "")
-                    champs_sgafvalue.NumCDI = mdur
+                    champs_dp.NumCDI = mdur
                 Case "NumeroRCS"
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
                     mdur = Replace(mdur, " ", "")
-                    champs_sgafvalue.NumeroRCS = mdur
+                    champs_dp.NumeroRCS = mdur
                 Case "rcs"
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.Rcs = mdur
+                    champs_dp.Rcs = mdur
                 Case "NumRecette"
                     mdur = Replace(mdur, "'", "''")
                     mdur = Replace(mdur, " ", "")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.NumRecette = mdur
+                    champs_dp.NumRecette = mdur
                 Case "NumTVAIntra"
                     mdur = Replace(mdur, "'", "''")
                     mdur = Replace(mdur, " ", "")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.NumTVAIntra = mdur
+                    champs_dp.NumTVAIntra = mdur
                 Case "NuméroFrp"
                     mdur = Replace(mdur, "'", "''")
                     mdur = Replace(mdur, " ", "")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.NuméroFrp = mdur
+                    champs_dp.NuméroFrp = mdur
                 Case "RaisonSociale"
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.RaisonSociale = mdur
+                    champs_dp.RaisonSociale = mdur
                 Case "RegimeFiscal"
                     mdur = Replace(mdur, "'", "''")
                     mdur = Replace(mdur, " ", "")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.RegimeFiscal = mdur
+                    champs_dp.RegimeFiscal = mdur
                 Case "RegimeTVA"
                     mdur = Replace(mdur, "'", "''")
                     mdur = Replace(mdur, " ", "")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.RegimeTVA = mdur
+                    champs_dp.RegimeTVA = mdur
                 Case "RepresentantLegal"
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.RepresentantLegal = mdur
+                    champs_dp.RepresentantLegal = mdur
                 Case "responsableDossier"
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.responsableDossier = mdur
+                    champs_dp.responsableDossier = mdur
                 ' This name differs from "responsableDossier" only in case and fills a
                 ' different member. The two stay apart only while string comparison is binary.
                 Case "ResponsableDossier"
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.ResponsableDossierM = mdur
+                    champs_dp.ResponsableDossierM = mdur
                 Case "responsableDossierAvecNom"
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.responsableDossierAvecNom = mdur
+                    champs_dp.responsableDossierAvecNom = mdur
                 Case "ResponsableEntreprise"
                     mdur = Replace(mdur, "'", "''")
-                    champs_sgafvalue.ResponsableEntreprise = mdur
+                    champs_dp.ResponsableEntreprise = mdur
                 Case "RespPaye"
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.RespPaye = mdur
+                    champs_dp.RespPaye = mdur
                 Case "RetraiteCh"
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.RetraiteCh = mdur
+                    champs_dp.RetraiteCh = mdur
                 Case "sGuid"
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.sGuid = mdur
+                    champs_dp.sGuid = mdur
                 Case "Siren"
                     mdur = Replace(mdur, "'", "''")
                     mdur = Replace(mdur, " ", "")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.Siren = mdur
+                    champs_dp.Siren = mdur
                 Case "Siret"
                     mdur = Replace(mdur, " ", "")
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.Siret = mdur
+                    champs_dp.Siret = mdur
                 Case "Specifique_au_SA"
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.Specifique_au_SA = mdur
+                    champs_dp.Specifique_au_SA = mdur
 
 
                 Case "Specifique_aux_SARL_SNC"
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.Specifique_aux_SARL_SNC = mdur
+                    champs_dp.Specifique_aux_SARL_SNC = mdur
                 Case "Specifique_SARL_SNC"
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.Specifique_SARL_SNC = mdur
+                    champs_dp.Specifique_SARL_SNC = mdur
                 Case "StatutFiscal"
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.StatutFiscal = mdur
+                    champs_dp.StatutFiscal = mdur
                 Case "TelCdi"
                     mdur = Replace(mdur, "'", "''")
-                    champs_sgafvalue.TelCdi = mdur
+                    champs_dp.TelCdi = mdur
                 Case "Telephone"
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.Telephone = mdur
+                    champs_dp.Telephone = mdur
                 Case "TelMedTrav"
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.TelMedTrav = mdur
+                    champs_dp.TelMedTrav = mdur
                 Case "TelPrevCadres"
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.TelPrevCadres = mdur
+                    champs_dp.TelPrevCadres = mdur
                 Case "TelUrssaf"
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.TelUrssaf = mdur
+                    champs_dp.TelUrssaf = mdur
                 Case "TypeEmployeur"
                     mdur = Replace(mdur, "'", "''")
-                    champs_sgafvalue.TypeEmployeur = mdur
+                    champs_dp.TypeEmployeur = mdur
                 Case "TélCaisCadres"
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.TelCaisCadres = mdur
+                    champs_dp.TelCaisCadres = mdur
                 Case "TélEmpCotRetCompNonC"
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.TelEmpCotRetCompNonC = mdur
+                    champs_dp.TelEmpCotRetCompNonC = mdur
                 Case "Urssaf"
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.Urssaf = mdur
+                    champs_dp.Urssaf = mdur
                 Case "UrssafCh"
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.UrssafCh = mdur
+                    champs_dp.UrssafCh = mdur
                 Case "ValNomTitresEuro"
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
                     mdur = PriremexMontant2(mdur, param2)
                     ' This is the same franc-to-euro division as capital, rounded to 2
                     ' decimals.
-                    champs_sgafvalue.ValNomTitresEuro = Math.Round(CDbl(mdur) / 6.55957, 2).ToString
+                    champs_dp.ValNomTitresEuro = Math.Round(CDbl(mdur) / 6.55957, 2).ToString
                 Case "Ville"
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.Ville = mdur
+                    champs_dp.Ville = mdur
                 Case "VilleCdi"
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.VilleCdi = mdur
+                    champs_dp.VilleCdi = mdur
                 Case "VilleGreffe"
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.VilleGreffe = mdur
+                    champs_dp.VilleGreffe = mdur
                 Case "VilleRec"
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.VilleRec = mdur
+                    champs_dp.VilleRec = mdur
                 Case "VilleUrssaf"
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.VilleUrssaf = mdur
+                    champs_dp.VilleUrssaf = mdur
 
                 Case "AdresseBanqueDossier"
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.AdresseBanqueDossier = mdur
+                    champs_dp.AdresseBanqueDossier = mdur
                 Case "CGA"
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.CGA = mdur
+                    champs_dp.CGA = mdur
                 Case "CodMedTrav"
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.CodMedTrav = mdur
+                    champs_dp.CodMedTrav = mdur
                 Case "CPCGA"
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.CPCGA = mdur
+                    champs_dp.CPCGA = mdur
                 Case "EmpCaisPrevNonC"
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.EmpCaisPrevNonC = mdur
+                    champs_dp.EmpCaisPrevNonC = mdur
                 Case "FaxCGA"
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.FaxCGA = mdur
+                    champs_dp.FaxCGA = mdur
                 Case "NomBanqueDossier"
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.NomBanqueDossier = mdur
+                    champs_dp.NomBanqueDossier = mdur
                 Case "siretCGA"
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.siretCGA = mdur
+                    champs_dp.siretCGA = mdur
                 Case "TelAssedic"
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.TelAssedic = mdur
+                    champs_dp.TelAssedic = mdur
                 Case "TelCGA"
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.telCGA = mdur
+                    champs_dp.telCGA = mdur
                 Case "Telephone2"
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.Telephone2 = mdur
+                    champs_dp.Telephone2 = mdur
                 Case "TelRec"
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.TelRec = mdur
+                    champs_dp.TelRec = mdur
                 Case "VilleCGA"
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.VilleCGA = mdur
+                    champs_dp.VilleCGA = mdur
                 Case "OrgAlloc"
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.OrgAlloc = mdur
+                    champs_dp.OrgAlloc = mdur
                 Case "adralloc"
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.Adralloc = mdur
+                    champs_dp.Adralloc = mdur
                 Case "telalloc"
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.telalloc = mdur
+                    champs_dp.telalloc = mdur
                 Case "adrmedtrav"
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.adrmedtrav = mdur
+                    champs_dp.adrmedtrav = mdur
                 Case "adrcaisprevnonc"
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.adrcaisprevnonc = mdur
+                    champs_dp.adrcaisprevnonc = mdur
 
                 Case "TelAGA"
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.TelAGA = mdur
+                    champs_dp.TelAGA = mdur
                 Case "DateAdhesion"
                     mdur = Replace(mdur, "'", "''")
                     mdur = Replace(mdur, "FFFF8000", "0")
                     Dte = CDbl(mdur)
-                    champs_sgafvalue.DateAdhesion = date_priremex(Dte)
+                    champs_dp.DateAdhesion = date_priremex(Dte)
                 Case "DateRadiationAGA"
                     mdur = Replace(mdur, "'", "''")
                     mdur = Replace(mdur, "FFFF8000", "0")
                     Dte = CDbl(mdur)
-                    champs_sgafvalue.DateRadiationAGA = date_priremex(Dte)
+                    champs_dp.DateRadiationAGA = date_priremex(Dte)
                 Case "DateRadiationCGA"
                     mdur = Replace(mdur, "'", "''")
                     mdur = Replace(mdur, "FFFF8000", "0")
                     Dte = CDbl(mdur)
-                    champs_sgafvalue.DateRadiationCGA = date_priremex(Dte)
+                    champs_dp.DateRadiationCGA = date_priremex(Dte)
                 Case "NCentre"
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.NCentre = mdur
+                    champs_dp.NCentre = mdur
                 Case "NomDuCentre"
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.NomDuCentre = mdur
+                    champs_dp.NomDuCentre = mdur
                 Case "AdrC1"
                     mdur = Replace(mdur, "'", "''")
                     mdur = controle_valeur(mdur)
-                    champs_sgafvalue.AdrC1 = mdur
+                    champs_dp.AdrC1 = mdur
 
 
             End Select
 
             ' The loop stops after exactly the number of fields read from the header, whatever
             ' is left in the string.
-            aga -= 1
+            nb_champs -= 1
         End While
-        If IsNumeric(Left(controle_valeurCodeQUADRA(champs_sgafvalue.CodeDossier), 6)) = True Then
-            NomPrenomDG = Left(controle_valeurCodeQUADRA(champs_sgafvalue.CodeDossier), 6)
-            NomPrenomDG = NomPrenomDG.PadLeft(6, "0"c)
+        If IsNumeric(Left(controle_valeurCodeQUADRA(champs_dp.CodeDossier), 6)) = True Then
+            cle_entree = Left(controle_valeurCodeQUADRA(champs_dp.CodeDossier), 6)
+            cle_entree = cle_entree.PadLeft(6, "0"c)
         Else
-            NomPrenomDG = Left(controle_valeurCodeQUADRA(champs_sgafvalue.CodeDossier), 6)
+            cle_entree = Left(controle_valeurCodeQUADRA(champs_dp.CodeDossier), 6)
         End If
-        champs_sgafvalue.CodeQuadra = NomPrenomDG
+        champs_dp.CodeQuadra = cle_entree
 ' Both the error exits and the normal path return from here. After an error, CodeQuadra holds
 ' "ERREUR".
 fin:
-        Return champs_sgafvalue
+        Return champs_dp
     End Function
 
 End Class
