@@ -31,7 +31,7 @@ Partial Public Class ExportPRIREMEX
         Place = Place + 6
         ' The 8 hex characters give a length in bytes, and each byte takes two hex characters.
         ' For example, "0000000A" gives 10 bytes, which is 20 characters of Mid.
-        Tailles = CInt(CLng("&H" & CStr((Mid(str, Place, 8)))) * 2)
+        Tailles = CInt(CLng("&H" & Mid(str, Place, 8)) * 2)
         Place = Place + 8
         ' Only the advance of Place matters here. Nom_champ is assigned again before the field
         ' loop reads it.
@@ -59,12 +59,12 @@ Partial Public Class ExportPRIREMEX
         Place += 8
 
         'Find lenght Nom de Methode
-        Tailles = CInt(CLng("&H" & CStr((Mid(str, Place, 8)))) * 2)
+        Tailles = CInt(CLng("&H" & Mid(str, Place, 8)) * 2)
         Place = Place + 8
         Nom_champ = hex2xor(Mid(str, Place, Tailles))
         Place += Tailles
         'Find lenght value
-        Tailles = CInt(CLng("&H" & CStr((Mid(str, Place, 8)))) * 2)
+        Tailles = CInt(CLng("&H" & Mid(str, Place, 8)) * 2)
         Place = Place + 8
         Nom_champ = hex2xor(Mid(str, Place, Tailles))
         Place += Tailles
@@ -96,7 +96,7 @@ Partial Public Class ExportPRIREMEX
         ' count of fields.
         Place = Place + 16
         ' This is a count of fields, so it is not doubled as the lengths are.
-        nb_champs = CInt(CLng("&H" & CStr((Mid(str, Place, 8)))))
+        nb_champs = CInt(CLng("&H" & Mid(str, Place, 8)))
         Place = Place + 8
 
         ' There is one pass per field, and every branch below must leave Place on the next
@@ -104,7 +104,7 @@ Partial Public Class ExportPRIREMEX
         While nb_champs > 0
             ' A field whose value is not read below has none, not the previous field's value.
             mdur = Nothing
-            Tailles = CInt(CLng("&H" & CStr((Mid(str, Place, 8)))) * 2)
+            Tailles = CInt(CLng("&H" & Mid(str, Place, 8)) * 2)
             Place = Place + 8
             Nom_champ = Hex2Xor(Mid(str, Place, Tailles))
 
@@ -173,7 +173,7 @@ Partial Public Class ExportPRIREMEX
                                             position_objet = position_objet + 8
                                             ' This is the number of entries in the referenced
                                             ' object. A count of zero reads nothing.
-                                            nb_entrees = CInt(CLng("&H" & CStr((Mid(str, position_objet, 8)))))
+                                            nb_entrees = CInt(CLng("&H" & Mid(str, position_objet, 8)))
                                             position_objet = position_objet + 8
                                             While nb_entrees > 0
 
@@ -197,7 +197,7 @@ Partial Public Class ExportPRIREMEX
                                                         ' Any other value here is a byte length, doubled to
                                                         ' count hex characters, followed by that many
                                                         ' characters passed to Hex2Xor.
-                                                        Tailles = CInt(CLng("&H" & CStr((Mid(str, position_objet, 8)))) * 2)
+                                                        Tailles = CInt(CLng("&H" & Mid(str, position_objet, 8)) * 2)
                                                         position_objet = position_objet + 8
                                                         mdur = Hex2Xor(Mid(str, position_objet, Tailles))
                                                         position_objet += Tailles
@@ -210,7 +210,7 @@ Partial Public Class ExportPRIREMEX
                                         ' characters that are skipped before the first value.
                                         Case "00000001"
                                             position_objet = position_objet + 8
-                                            nb_entrees = CInt(CLng("&H" & CStr((Mid(str, position_objet, 8)))))
+                                            nb_entrees = CInt(CLng("&H" & Mid(str, position_objet, 8)))
                                             ' The 24 characters are the count itself plus 16
                                             ' more. The loop then runs count - 1 times, each
                                             ' pass moving 16 and reading the second 8. With a
@@ -227,7 +227,7 @@ Partial Public Class ExportPRIREMEX
                                                     ' The hex value is stored as decimal text, for
                                                     ' example "00000010" becomes "16". The date cases
                                                     ' that use CDbl expect it in that form.
-                                                    mdur = CLng("&H" & CStr((Mid(str, position_objet, 8)))).ToString
+                                                    mdur = CLng("&H" & Mid(str, position_objet, 8)).ToString
                                                 End If
                                                 nb_entrees = nb_entrees - 1
                                                 position_objet = position_objet + 8
@@ -240,7 +240,7 @@ Partial Public Class ExportPRIREMEX
 
                                             position_objet = position_objet + 8
 
-                                            nb_entrees = CInt(CLng("&H" & CStr((Mid(str, position_objet, 8)))))
+                                            nb_entrees = CInt(CLng("&H" & Mid(str, position_objet, 8)))
                                             position_objet = position_objet + 8
                                             While nb_entrees > 0
 
@@ -249,14 +249,14 @@ Partial Public Class ExportPRIREMEX
                                                 If Mid(str, position_objet, 8) = "FFFF8000" Then
                                                     mdur = "FFFF8000"
                                                 Else
-                                                    mdur = CLng("&H" & CStr((Mid(str, position_objet, 8)))).ToString
+                                                    mdur = CLng("&H" & Mid(str, position_objet, 8)).ToString
                                                 End If
                                                 nb_entrees = nb_entrees - 1
                                                 position_objet = position_objet + 8
                                             End While
                                         Case "00000004"
                                             position_objet = position_objet + 8
-                                            nb_entrees = CInt(CLng("&H" & CStr((Mid(str, position_objet, 8)))))
+                                            nb_entrees = CInt(CLng("&H" & Mid(str, position_objet, 8)))
                                             position_objet = position_objet + 8
                                             While nb_entrees > 0
                                                 cle_entree = Mid(str, position_objet, 8)
@@ -264,7 +264,7 @@ Partial Public Class ExportPRIREMEX
                                                 If Mid(str, position_objet, 8) = "FFFF8000" Then
                                                     mdur = "FFFF8000"
                                                 Else
-                                                    mdur = CLng("&H" & CStr((Mid(str, position_objet, 8)))).ToString
+                                                    mdur = CLng("&H" & Mid(str, position_objet, 8)).ToString
                                                 End If
                                                 nb_entrees = nb_entrees - 1
                                                 position_objet = position_objet + 8
@@ -273,7 +273,7 @@ Partial Public Class ExportPRIREMEX
                                         ' key and a 16-character value.
                                         Case "00000005"
                                             position_objet = position_objet + 8
-                                            nb_entrees = CInt(CLng("&H" & CStr((Mid(str, position_objet, 8)))))
+                                            nb_entrees = CInt(CLng("&H" & Mid(str, position_objet, 8)))
 
                                             position_objet = position_objet + 8
                                             While nb_entrees > 0
@@ -303,7 +303,7 @@ Partial Public Class ExportPRIREMEX
                         ' moves past it so the next field starts right after.
                         Case "00000001"
                             Place = Place + 8
-                            Tailles = CInt(CLng("&H" & CStr((Mid(str, Place, 8)))) * 2)
+                            Tailles = CInt(CLng("&H" & Mid(str, Place, 8)) * 2)
                             Place = Place + 8
                             mdur = hex2xor(Mid(str, Place, Tailles))
                             Place += Tailles

@@ -250,7 +250,7 @@ Partial Public Class ExportPRIREMEX
                 Suite = Mid(Suite, 3, 10 + PosVirgule)
             End If
             ' The bit string must hold only 0 and 1 and at most 64 digits.
-            MontantL = CLng(Convert.ToInt64(Suite, 2)) 'converion binaire en nombre base 10 (long)
+            MontantL = Convert.ToInt64(Suite, 2) 'converion binaire en nombre base 10 (long)
             MontantD = FromBinD(Partie_Decimale)
             ' CStr formats with the current culture, so the decimal separator follows the machine
             ' settings.
