@@ -35,7 +35,7 @@ Partial Public Class ExportPRIREMEX
         Place = Place + 8
         ' Only the advance of Place matters here. Nom_champ is assigned again before the field
         ' loop reads it.
-        Nom_champ = Hex2Xor(Mid(str, Place, Tailles))
+        Nom_champ = hex2xor(Mid(str, Place, Tailles))
 
         Place += Tailles
         'Find Objet définition de formulaire avec sa Méthode
@@ -106,7 +106,7 @@ Partial Public Class ExportPRIREMEX
             mdur = Nothing
             Tailles = CInt(CLng("&H" & Mid(str, Place, 8)) * 2)
             Place = Place + 8
-            Nom_champ = Hex2Xor(Mid(str, Place, Tailles))
+            Nom_champ = hex2xor(Mid(str, Place, Tailles))
 
             Place += Tailles
             ' This 8-character tag gives the layout of the value after the field name. With a
@@ -196,10 +196,10 @@ Partial Public Class ExportPRIREMEX
                                                     Case Else
                                                         ' Any other value here is a byte length, doubled to
                                                         ' count hex characters, followed by that many
-                                                        ' characters passed to Hex2Xor.
+                                                        ' characters passed to hex2xor.
                                                         Tailles = CInt(CLng("&H" & Mid(str, position_objet, 8)) * 2)
                                                         position_objet = position_objet + 8
-                                                        mdur = Hex2Xor(Mid(str, position_objet, Tailles))
+                                                        mdur = hex2xor(Mid(str, position_objet, Tailles))
                                                         position_objet += Tailles
                                                 End Select
                                                 nb_entrees -= 1
