@@ -474,38 +474,38 @@ Partial Public Class ExportPRIREMEX
         val_hexa = Replace(val_hexa, "-", "")
         val_hexa = BitConverter.ToString(br.ReadBytes(4))
         val_hexa = Replace(val_hexa, "-", "")
-        Dim nb_ref_reglement_titulaire As Integer = CInt(CLng("&H" & val_hexa))
-        Dim libelle_destinataire, nom_champ, ref_sous_section As String
+        Dim nbVal As Integer = CInt(CLng("&H" & val_hexa))
+        Dim valeur, nom_champ, ref_sous_section As String
         ' The count is checked before any row is added. Each entry takes 4 bytes, so 40 bytes left
         ' allow at most 10 entries, and a larger count throws EndOfStreamException.
-        If nb_ref_reglement_titulaire > (br.BaseStream.Length - br.BaseStream.Position) \ 4 Then
+        If nbVal > (br.BaseStream.Length - br.BaseStream.Position) \ 4 Then
             Throw New System.IO.EndOfStreamException()
         End If
-        While nb_ref_reglement_titulaire > 0
+        While nbVal > 0
             val_hexa = BitConverter.ToString(br.ReadBytes(4))
             val_hexa = Replace(val_hexa, "-", "")
-            libelle_destinataire = val_hexa
+            valeur = val_hexa
             Dim dr As DataRow
             dr = dsPriremex.Tables(table).NewRow
             dr.Item("Numero_section") = numero_section
             dr.Item("Type_section") = type_section
             dr.Item("Nom_champ") = nom_champ
             ' VALEUR_CHAMP holds the raw 8-digit hex of the entry.
-            dr.Item("VALEUR_CHAMP") = libelle_destinataire
+            dr.Item("VALEUR_CHAMP") = valeur
             dr.Item("Ref_Sous_Section") = ref_sous_section
             dsPriremex.Tables(table).Rows.Add(dr)
-            nb_ref_reglement_titulaire = nb_ref_reglement_titulaire - 1
+            nbVal = nbVal - 1
         End While
         val_hexa = BitConverter.ToString(br.ReadBytes(4))
         val_hexa = Replace(val_hexa, "-", "")
         compteur_data = CInt(CLng("&H" & val_hexa))
-        libelle_destinataire = ""
+        valeur = ""
         val_hexa = BitConverter.ToString(lire_octets(br, compteur_data))
         val_hexa = Replace(val_hexa, "-", "")
-        libelle_destinataire = hex2xor(val_hexa)
+        valeur = hex2xor(val_hexa)
         ' The decoded label goes into Nom_champ with apostrophes doubled, and into VALEUR_CHAMP as
         ' it was read.
-        nom_champ = libelle_destinataire
+        nom_champ = valeur
         nom_champ = Replace(nom_champ, "'", "''")
 
 
@@ -514,7 +514,7 @@ Partial Public Class ExportPRIREMEX
         dr_1.Item("Numero_section") = numero_section
         dr_1.Item("Type_section") = type_section
         dr_1.Item("Nom_champ") = nom_champ
-        dr_1.Item("VALEUR_CHAMP") = libelle_destinataire
+        dr_1.Item("VALEUR_CHAMP") = valeur
         dr_1.Item("Ref_Sous_Section") = ref_sous_section
         dsPriremex.Tables(table).Rows.Add(dr_1)
         ' The two trailing words are read only to advance the stream.
@@ -541,34 +541,34 @@ Partial Public Class ExportPRIREMEX
         val_hexa = Replace(val_hexa, "-", "")
         val_hexa = BitConverter.ToString(br.ReadBytes(4))
         val_hexa = Replace(val_hexa, "-", "")
-        Dim nb_ref_reglement_titulaire As Integer = CInt(CLng("&H" & val_hexa))
-        Dim libelle_destinataire, nom_champ, ref_sous_section As String
+        Dim nbVal As Integer = CInt(CLng("&H" & val_hexa))
+        Dim valeur, nom_champ, ref_sous_section As String
 
-        If nb_ref_reglement_titulaire > (br.BaseStream.Length - br.BaseStream.Position) \ 4 Then
+        If nbVal > (br.BaseStream.Length - br.BaseStream.Position) \ 4 Then
             Throw New System.IO.EndOfStreamException()
         End If
-        While nb_ref_reglement_titulaire > 0
+        While nbVal > 0
             val_hexa = BitConverter.ToString(br.ReadBytes(4))
             val_hexa = Replace(val_hexa, "-", "")
-            libelle_destinataire = val_hexa
+            valeur = val_hexa
             Dim dr As DataRow
             dr = dsPriremex.Tables("T00000025").NewRow
             dr.Item("Numero_section") = numero_section
             dr.Item("Type_section") = type_section
             dr.Item("Nom_champ") = nom_champ
-            dr.Item("VALEUR_CHAMP") = libelle_destinataire
+            dr.Item("VALEUR_CHAMP") = valeur
             dr.Item("Ref_Sous_Section") = ref_sous_section
             dsPriremex.Tables("T00000025").Rows.Add(dr)
-            nb_ref_reglement_titulaire = nb_ref_reglement_titulaire - 1
+            nbVal = nbVal - 1
         End While
         val_hexa = BitConverter.ToString(br.ReadBytes(4))
         val_hexa = Replace(val_hexa, "-", "")
         compteur_data = CInt(CLng("&H" & val_hexa))
-        libelle_destinataire = ""
+        valeur = ""
         val_hexa = BitConverter.ToString(lire_octets(br, compteur_data))
         val_hexa = Replace(val_hexa, "-", "")
-        libelle_destinataire = hex2xor(val_hexa)
-        nom_champ = libelle_destinataire
+        valeur = hex2xor(val_hexa)
+        nom_champ = valeur
         nom_champ = Replace(nom_champ, "'", "''")
 
         Dim dr_1 As DataRow
@@ -576,7 +576,7 @@ Partial Public Class ExportPRIREMEX
         dr_1.Item("Numero_section") = numero_section
         dr_1.Item("Type_section") = type_section
         dr_1.Item("Nom_champ") = nom_champ
-        dr_1.Item("VALEUR_CHAMP") = libelle_destinataire
+        dr_1.Item("VALEUR_CHAMP") = valeur
         dr_1.Item("Ref_Sous_Section") = ref_sous_section
         dsPriremex.Tables("T00000025").Rows.Add(dr_1)
 
